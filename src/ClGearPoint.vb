@@ -1,0 +1,165 @@
+''' <summary>
+''' 2D point. Writing x or y directly leaves PointK returning the old values, so set coordinates
+''' through xCoord, yCoord, PointK or the constructor.
+''' </summary>
+Friend Class ClGearPoint
+	Public x As Double
+	Public y As Double
+	Private PointKint(1) As Double
+	
+	
+	Sub New()
+	End Sub
+	Sub New(ByVal x As Double, ByVal y As Double)
+		Me.x = x
+		Me.y = y
+		PointKint(0) = Me.x
+		PointKint(1) = Me.y
+	End Sub
+	''' <summary>
+	''' The getter builds a new array, so changing it does not move the point. The setter needs a
+	''' value indexable at 0 and 1.
+	''' </summary>
+	Public Property PointK() As Object
+		Get
+			PointK = New Object() {PointKint(0), PointKint(1)}
+		End Get
+		Set(ByVal value As Object)
+			Me.x = value(0)
+			Me.y = value(1)
+			PointKint(0) = x
+			PointKint(1) = y
+		End Set
+	End Property
+    Public Property xCoord() As Double
+        Get
+            xCoord = x
+        End Get
+        Set(ByVal Value As Double)
+            x = Value
+            PointKint(0) = x
+        End Set
+    End Property
+    Public Property yCoord() As Double
+        Get
+            yCoord = y
+        End Get
+        Set(ByVal Value As Double)
+            y = Value
+            PointKint(1) = Value
+        End Set
+    End Property
+	
+	Public Function distance(ByVal point As ClGearPoint) As Double
+		
+		Dim thisX As Double
+		Dim thisY As Double
+		Dim thatX As Double
+		Dim thatY As Double
+		thisX = x
+		thisY = y
+		thatX = point.xCoord
+		thatY = point.yCoord
+		
+		distance = Math.Sqrt(Math.Pow((thatX - thisX), 2) + Math.Pow((thatY - thisY), 2))
+		
+	End Function
+	
+	''' <summary>
+	''' Direction in degrees, in [0, 360), of the vector from the given point to this one. For
+	''' example, this (0,0) and point (1,1) give quadrant 3, 45 + 180 = 225. Coinciding points give
+	''' 0/0, so the result is NaN.
+	''' </summary>
+	Public Function angle(ByVal point As ClGearPoint) As Double
+		
+		Dim thisY As Double
+		Dim thatY As Double
+		Dim d As Double
+		Dim dp As Double
+		Dim av As Double
+		Dim quad As Integer
+		quad = getQuadrant(point)
+		thatY = point.yCoord
+		thisY = y
+		dp = thatY - thisY
+		d = distance(point)
+		av = Math.Asin(Math.Abs(dp / d)) * 180 / Math.PI
+		If quad = 2 Then
+			av = 180 - av
+		ElseIf quad = 3 Then 
+			av = 180 + av
+		ElseIf quad = 4 Then 
+			av = 360 - av
+		End If
+		angle = av
+	End Function
+
+	''' <summary>
+	''' Points on an axis fall into the quadrant tested with &gt;=. -1 is reached only when a
+	''' coordinate is NaN, because then every comparison is false.
+	''' </summary>
+	Public Function getQuadrant(ByVal point As ClGearPoint) As Integer
+		
+		Dim thisX As Double
+		Dim thisY As Double
+		Dim thatX As Double
+		Dim thatY As Double
+		thisX = x
+		thatX = point.xCoord
+		thisY = y
+		thatY = point.yCoord
+		If (thisX - thatX) >= 0 And (thisY - thatY) >= 0 Then
+			getQuadrant = 1
+		ElseIf (thisX - thatX) < 0 And (thisY - thatY) >= 0 Then 
+			getQuadrant = 2
+		ElseIf (thisX - thatX) < 0 And (thisY - thatY) < 0 Then 
+			getQuadrant = 3
+		ElseIf (thisX - thatX) >= 0 And (thisY - thatY) < 0 Then 
+			getQuadrant = 4
+		Else
+			getQuadrant = -1
+		End If
+	End Function
+	
+	''' <summary>
+	''' Perpendicular bisector as y = intAvY * x + intAvX. For example, (0,0) and (2,2) give slope
+	''' -1 and intercept 2. A horizontal pair gives a vertical bisector, passed in inf with slope
+	''' and intercept 0. Coinciding points return Nothing.
+	''' </summary>
+	Public Function bisectorSide(ByVal point As ClGearPoint) As ClLine
+		
+		
+		Dim intAvX As Double
+		Dim intAvY As Double
+		Dim xThis As Double
+		Dim xThat As Double
+		Dim yThis As Double
+		Dim yThat As Double
+		Dim inf As Double
+		
+		
+		If distance(point) <> 0 Then
+			inf = 0
+			intAvY = 0
+			intAvX = 0
+			xThis = x
+			yThis = y
+			xThat = point.xCoord
+			yThat = point.yCoord
+			'if both ys are the same then the equation is undefined for the slope
+			If yThis = yThat Then
+				inf = 0.5 * (xThis + xThat)
+			Else
+				
+				intAvY = (((xThis - xThat) * -1) / (yThis - yThat))
+				intAvX = ((Math.Pow(xThis, 2) - Math.Pow(xThat, 2) + Math.Pow(yThis, 2) - Math.Pow(yThat, 2)) / (2 * (yThis - yThat)))
+				
+			End If
+			bisectorSide = New ClLine(inf, intAvY, intAvX)
+			Exit Function
+		End If
+		
+		bisectorSide = Nothing
+		
+	End Function
+End Class
