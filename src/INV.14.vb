@@ -9,11 +9,12 @@ Partial Module INV
     End Function
 
     Private Function spiegelPunkt(ByRef xCoord As Double, ByRef yCoord As Double, ByRef winkel As Double) As Double()
-        spiegelPunkt = {0.0#, 0.0#}
+        Dim punkt() As Double = {0.0#, 0.0#}
         ' Mirrors the point across a line through the origin at angle winkel. For example, winkel
         ' = π/4 maps (1, 0) to (0, 1). The ByRef arguments are not changed.
-        spiegelPunkt(0) = Math.Cos(2 * winkel) * xCoord + Math.Sin(2 * winkel) * yCoord
-        spiegelPunkt(1) = Math.Sin(2 * winkel) * xCoord - Math.Cos(2 * winkel) * yCoord
+        punkt(0) = Math.Cos(2 * winkel) * xCoord + Math.Sin(2 * winkel) * yCoord
+        punkt(1) = Math.Sin(2 * winkel) * xCoord - Math.Cos(2 * winkel) * yCoord
+        spiegelPunkt = punkt
     End Function
 
     Public Sub swgearChange(ByRef InvApp As Inventor.Application, ByRef gobjDocument As Inventor.PartDocument, ByRef zahnFeature As Object)

@@ -6,7 +6,7 @@ Imports Inventor
 Partial Module INV
     ''' <summary>
     ''' Builds or updates a shaft. A selected revolve feature is updated in place only if it carries
-    ''' the "AttribNameGWJ" set with a "GWJeA" item whose Calculation type is "Shaft", and only if
+    ''' the "AttribNameGALBEDOR" set with a "GWJeA" item whose Calculation type is "Shaft", and only if
     ''' the user answers Yes. In every other case a new shaft is sketched and revolved, either in
     ''' the active part or in a new part.
     ''' </summary>
@@ -97,7 +97,7 @@ Partial Module INV
                     On Error Resume Next
 
                     attset = Nothing
-                    attset = revolvetemp.AttributeSets("AttribNameGWJ")
+                    attset = revolvetemp.AttributeSets("AttribNameGALBEDOR")
                     ' Normal error handling resumes right after the lookup so later failures still
                     ' reach ErrorLabel.
                     On Error GoTo ErrorLabel
@@ -120,6 +120,8 @@ Partial Module INV
                                 ' builds a new part instead of changing the selected one.
                                 answer = MsgBox(lang.getText("txt_bauteil_anpassen"), 4, msgboxHeadline)
                                 If answer = 6 Then
+                                    ' The new lengths and diameters come from the calculation just read.
+                                    xmldoc = shaft.XML_Data
                                     n = xmldoc.GetElementsByTagName("Segment")
                                     If Not Nothing Is n(0) Then
                                         For i = 0 To (n.Count - 1)
