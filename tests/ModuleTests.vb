@@ -1,0 +1,90 @@
+Imports System.Xml
+
+''' <summary>Jobs 3 to 5: calculation modules, free modules and the help page in the browser.</summary>
+Public Class ModuleTests
+    Inherits AddInTest
+
+    Private Sub WithUser(name As String, pw As String)
+        Settings(Sub(d)
+                     For Each u As XmlNode In d.GetElementsByTagName("user").Cast(Of XmlNode).ToList()
+                         u.ParentNode.RemoveChild(u)
+                     Next
+                     If name Is Nothing Then Return
+                     Dim u2 = d.CreateElement("user")
+                     u2.SetAttribute("username", name)
+                     u2.SetAttribute("password", pw)
+                     d.DocumentElement.AppendChild(u2)
+                 End Sub)
+    End Sub
+
+    ''' <summary>Builds the sample shaft in a new part (behind the licence check).</summary>
+    Private Sub BuildShaft()
+        Exchange("Shaft.xml")
+        shaft = New ClShaft
+        Assert.True(PartDataFile("Shaft", 0, ""))
+        swshaft()
+    End Sub
+
+    <Fact>
+    Public Sub CalculationModuleGetsUserPasswordModuleNameAndTheStoredCalculation()
+        WithUser("tester", "secret")
+        Start()
+        BuildShaft()
+        Answers.Enqueue(MsgBoxResult.Yes)                  ' open the calculation stored in the part
+        Run("GALBEDOR_mnuShaft")
+        Assert.True(Shown(T("msg_opencalcfrompart")))
+        Dim url = Assert.Single(Inventor.Browser.Urls)
+        Dim modul = Attr(SettingsDoc(), "calculation", "shaft")
+        Dim prefix = BasePath() & "AppletProjectManager.html?AGBAkzeptiert=true&userName=tester&password=secret&modulName=" & modul & "&localFile="
+        Assert.StartsWith(prefix, url)
+        Dim local As New XmlDocument
+        local.Load(url.Substring(prefix.Length))
+        Assert.Equal(Stored(Features(Of Inventor.RevolveFeature)(Part)(0)), local.OuterXml)
+    End Sub
+
+    <Fact>
+    Public Sub CalculationModuleWithoutUserAsksToRegister()
+        WithUser(Nothing, Nothing)
+        Start()
+        Answers.Enqueue(MsgBoxResult.No)
+        Run("GALBEDOR_mnuRollerBearing")
+        Assert.Equal(T("msg_test_eassistant"), Assert.Single(Boxes).Title)
+        Assert.Empty(Inventor.Browser.Urls)
+        Answers.Enqueue(MsgBoxResult.Yes)
+        Run("GALBEDOR_mnuRollerBearing")
+        Assert.Equal({Attr(SettingsDoc(), "mainParameters", "register")}, Inventor.Browser.Urls)
+    End Sub
+
+    <Fact>
+    Public Sub TwoStoredCalculationsOfOneTypeBreakAfterTheWarning()
+        WithUser("tester", "secret")
+        Start()
+        BuildShaft()
+        ' A second shaft calculation on another feature of the same part.
+        Dim other = Part.ComponentDefinition.Features.Cast(Of Object).Last()
+        savedatatoCAD(App, Part, other, shaft.XML_Data)
+        Answers.Enqueue(MsgBoxResult.Yes)
+        Assert.Equal("BREAK", loaddataCAD("Shaft", 0, False))
+        Assert.True(Shown(T("msg_multishaftcalc")))
+        Answers.Enqueue(MsgBoxResult.Yes)
+        Run("GALBEDOR_mnuShaft")
+        Assert.Empty(Inventor.Browser.Urls)
+    End Sub
+
+    <Fact>
+    Public Sub FreeModuleOpensItsPage()
+        WithUser(Nothing, Nothing)
+        Start()
+        Run("GALBEDOR_mnu_FitCalculation")
+        Assert.Equal({BasePath() & Attr(SettingsDoc(), "calculation", "fitcalc")}, Inventor.Browser.Urls)
+        Assert.Empty(Boxes)
+    End Sub
+
+    <Fact>
+    Public Sub HelpOpensTheHelpPage()
+        Start()
+        Run("GALBEDOR_mnu_eAOnlineHelp")
+        Assert.Equal({Attr(SettingsDoc(), "mainParameters", "eassistanthelp")}, Inventor.Browser.Urls)
+        Assert.Empty(Boxes)
+    End Sub
+End Class
