@@ -195,6 +195,7 @@ Public MustInherit Class AddInTest
     End Sub
 
     Protected Function Start(Optional major As Integer = 18) As Inventor.Application
+        If AddIn IsNot Nothing Then AddIn.Deactivate()
         App = New Inventor.Application()
         App.SoftwareVersion.Major = major
         Dim t = GetType(ClShaft).Assembly.GetTypes().First(

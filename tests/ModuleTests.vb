@@ -6,14 +6,9 @@ Public Class ModuleTests
 
     Private Sub WithUser(name As String, pw As String)
         Settings(Sub(d)
-                     For Each u As XmlNode In d.GetElementsByTagName("user").Cast(Of XmlNode).ToList()
-                         u.ParentNode.RemoveChild(u)
-                     Next
-                     If name Is Nothing Then Return
-                     Dim u2 = d.CreateElement("user")
-                     u2.SetAttribute("username", name)
-                     u2.SetAttribute("password", pw)
-                     d.DocumentElement.AppendChild(u2)
+                     Dim u = CType(d.GetElementsByTagName("user")(0), XmlElement)
+                     u.SetAttribute("username", name)
+                     u.SetAttribute("password", pw)
                  End Sub)
     End Sub
 
@@ -38,14 +33,15 @@ Public Class ModuleTests
         Dim prefix = BasePath() & "AppletProjectManager.html?AGBAkzeptiert=true&userName=tester&password=secret&modulName=" & modul & "&localFile="
         Assert.StartsWith(prefix, url)
         Dim local As New XmlDocument
-        local.Load(url.Substring(prefix.Length))
-        Assert.Equal(Stored(Features(Of Inventor.RevolveFeature)(Part)(0)), local.OuterXml)
+        local.Load(url.Substring(prefix.Length).Replace("\", "/"))
+        Dim saved As New XmlDocument
+        saved.LoadXml(Stored(Features(Of Inventor.RevolveFeature)(Part)(0)))
+        Assert.Equal(saved.OuterXml, local.OuterXml)
     End Sub
 
     <Fact>
     Public Sub CalculationModuleWithoutUserAsksToRegister()
-        WithUser(Nothing, Nothing)
-        Start()
+        Start()                                           ' shipped settings: no user
         Answers.Enqueue(MsgBoxResult.No)
         Run("GALBEDOR_mnuRollerBearing")
         Assert.Equal(T("msg_test_eassistant"), Assert.Single(Boxes).Title)
@@ -73,8 +69,7 @@ Public Class ModuleTests
 
     <Fact>
     Public Sub FreeModuleOpensItsPage()
-        WithUser(Nothing, Nothing)
-        Start()
+        Start()                                           ' shipped settings: no user
         Run("GALBEDOR_mnu_FitCalculation")
         Assert.Equal({BasePath() & Attr(SettingsDoc(), "calculation", "fitcalc")}, Inventor.Browser.Urls)
         Assert.Empty(Boxes)

@@ -153,12 +153,19 @@ Class HostForm
             If tab.InternalName <> "GALBEDOR_MenuPopupCmdBar" Then Continue For
             ribbonBar.Controls.Add(New Label With {.Text = ribbonName & " ribbon, tab:" & vbCrLf & tab.DisplayName, .AutoSize = True, .Font = New Font(Font, FontStyle.Bold), .Margin = New Padding(3, 14, 3, 3)})
             For Each panel As Inventor.RibbonPanel In tab.RibbonPanels
-                Dim box As New GroupBox With {.Text = panel.DisplayName, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink}
-                Dim flow As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoSize = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = True, .MaximumSize = New Size(0, 110)}
+                ' Columns of up to four controls, as a ribbon panel shows them.
+                Dim columns As New FlowLayoutPanel With {.AutoSize = True, .WrapContents = False, .Location = New Point(4, 16)}
+                Dim column As FlowLayoutPanel = Nothing
                 For Each control As Inventor.CommandControl In panel.CommandControls
-                    flow.Controls.Add(MakeControl(control))
+                    If column Is Nothing OrElse column.Controls.Count = 4 Then
+                        column = New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .Margin = Padding.Empty}
+                        columns.Controls.Add(column)
+                    End If
+                    column.Controls.Add(MakeControl(control))
                 Next
-                box.Controls.Add(flow)
+                Dim box As New GroupBox With {.Text = panel.DisplayName}
+                box.Controls.Add(columns)
+                box.Size = columns.PreferredSize + New Size(10, 22)
                 ribbonBar.Controls.Add(box)
             Next
         Next
@@ -204,6 +211,7 @@ Class HostForm
         Catch ex As Exception
             ShowError("Model click", ex)
         End Try
+        RefreshAll()
     End Sub
 
     Private Sub PaintModelArea(sender As Object, e As PaintEventArgs)
@@ -269,7 +277,8 @@ Class HostForm
         Dim selected = Items(Try_(Function() doc.SelectSet))
         If selected.Count > 0 Then sb.AppendLine("Selected: " & String.Join(", ", selected.ConvertAll(AddressOf PickName)))
         AppendAttributes(sb, doc, "")
-        For Each p In Items(Try_(Function() doc.PropertySets.Item("Inventor User Defined Properties")))
+        ' The custom iProperties: the property set "Inventor User Defined Properties", by its internal name.
+        For Each p In Items(Try_(Function() doc.PropertySets.Item("{D5CDD505-2E9C-101B-9397-08002B2CF9AE}")))
             sb.AppendLine("iProperty " & NameOf_(p) & " = " & Format(Try_(Function() p.Value)))
         Next
         Dim parameters As New List(Of String)
