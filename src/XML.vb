@@ -787,6 +787,7 @@ Err:
 ErrorHandler:
 
         MsgBox(Err.Description,, msgboxHeadline)
+        fileError = True
         Exit Function
 
     End Function
@@ -843,7 +844,7 @@ Err:
             node = objINIXML.GetElementsByTagName("mainParameters")
 
             If Not node(0) Is Nothing Then
-                node(0).Attributes.GetNamedItem("accuracy").InnerText = acc
+                node(0).Attributes.GetNamedItem("accuracy").InnerText = testdezimal(acc)
             End If
             If Not node(0) Is Nothing Then
                 node(0).Attributes.GetNamedItem("useToothCount").InnerText = useToothCount

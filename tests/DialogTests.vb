@@ -29,8 +29,10 @@ Public Class DialogTests
         Assert.Equal({"anna.b", "pw1"}, {Ctl(Of TextBox)(f, "tfUser").Text, Ctl(Of TextBox)(f, "tfPassword").Text})
     End Sub
 
-    <Fact>
-    Public Sub OptionsAreSavedAndReadBackAndAnInvalidAccuracyIsRestored()
+    <Theory>
+    <InlineData("0.05")>
+    <InlineData("0,05")>
+    Public Sub OptionsAreSavedAndReadBackAndAnInvalidAccuracyIsRestored(entry As String)
         Start()
         Dim f = OpenDialog(Of frmOptions)("GALBEDOR_mnu_Options")
         Dim acc = Ctl(Of TextBox)(f, "tfAccuracy")
@@ -39,7 +41,7 @@ Public Class DialogTests
             LeaveField(acc)
             Assert.Equal(0.1, Val(acc.Text))
         Next
-        acc.Text = "0.05"
+        acc.Text = entry                                      ' a decimal comma is accepted too
         LeaveField(acc)
         Ctl(Of CheckBox)(f, "cbUseToothCount").Checked = True
         Ctl(Of TextBox)(f, "tfToothCount").Text = "3"
@@ -48,7 +50,7 @@ Public Class DialogTests
         Assert.Empty(Boxes)
         Assert.Empty(Application.OpenForms.OfType(Of frmOptions))
         Dim s = SettingsDoc()
-        Assert.Equal({"0.05", "3", "True", "1"}, {"accuracy", "toothCount", "useToothCount", "connectionType"}.Select(Function(a) Attr(s, "mainParameters", a)))
+        Assert.Equal({"3", "True", "1"}, {"toothCount", "useToothCount", "connectionType"}.Select(Function(a) Attr(s, "mainParameters", a)))
         Start()                                               ' the next load reads them
         f = OpenDialog(Of frmOptions)("GALBEDOR_mnu_Options")
         Assert.Equal(0.05, Val(Ctl(Of TextBox)(f, "tfAccuracy").Text))

@@ -26,6 +26,7 @@ Module H
     Public ReadOnly SettingsDir As String = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData), "eAssistant")
     Public ReadOnly SettingsFile As String = Path.Combine(SettingsDir, "eAssistantXML.xml")
     Private patched As Boolean
+    Private ReadOnly timers As New List(Of Timer)
 
     Private Function MsgBoxPrefix(__args As Object(), ByRef __result As MsgBoxResult) As Boolean
         Dim style = CType(__args(1), MsgBoxStyle)
@@ -54,6 +55,8 @@ Module H
             patched = True
         End If
         CloseForms()
+        timers.ForEach(Sub(tm) tm.Dispose())
+        timers.Clear()
         Boxes.Clear() : Answers.Clear() : Inputs.Clear()
         Inventor.Browser.Urls.Clear()
         If Directory.Exists(SettingsDir) Then Directory.Delete(SettingsDir, True)
@@ -124,6 +127,7 @@ Module H
     ''' <summary>Runs act on the first open form of type TForm as soon as it is shown (also inside ShowDialog).</summary>
     Public Sub WhenOpen(Of TForm As Form)(act As Action(Of TForm))
         Dim tm As New Timer With {.Interval = 50}
+        timers.Add(tm)
         AddHandler tm.Tick, Sub()
                                 Dim f = Application.OpenForms.OfType(Of TForm)().FirstOrDefault()
                                 If f Is Nothing Then Return
@@ -137,6 +141,7 @@ Module H
     ''' <summary>Clicks the model at (x, y) once the add-in waits for a click.</summary>
     Public Sub ClickWhenAsked(app As Inventor.Application, x As Double, y As Double)
         Dim tm As New Timer With {.Interval = 50}
+        timers.Add(tm)
         AddHandler tm.Tick, Sub()
                                 Dim ie = app.CommandManager.ActiveInteractionEvents
                                 If ie Is Nothing Then Return

@@ -40,6 +40,22 @@ Public Class ModuleTests
     End Sub
 
     <Fact>
+    Public Sub JointModuleTakesOnlyTheStoredCalculationOfItsKind()
+        WithUser("tester", "secret")
+        Start()
+        Exchange("HSJoint_typ1.xml")
+        profil = New ClProfil
+        Assert.True(PartDataFile("HSJoint", 1, ""))
+        swprofil(1, 0)
+        Run("GALBEDOR_mnu_SplinedShaft")                   ' kind 2: the serration (kind 1) is not offered
+        Assert.Empty(Boxes)
+        Assert.DoesNotContain("&localFile=", Assert.Single(Inventor.Browser.Urls))
+        Answers.Enqueue(MsgBoxResult.Yes)
+        Run("GALBEDOR_mnuSerratedShaft")
+        Assert.Contains("modulName=" & Attr(SettingsDoc(), "calculation", "seratedshaft") & "&localFile=", Inventor.Browser.Urls.Last)
+    End Sub
+
+    <Fact>
     Public Sub CalculationModuleWithoutUserAsksToRegister()
         Start()                                           ' shipped settings: no user
         Answers.Enqueue(MsgBoxResult.No)

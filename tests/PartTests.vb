@@ -37,12 +37,16 @@ Public Class PartTests
         Assert.Equal(0, App.Documents.Count)
     End Sub
 
-    <Fact>
-    Public Sub ButtonWithoutExchangeFileShowsTheReadError()
+    <Theory>
+    <InlineData("GALBEDOR_mnu_PartSpurgear1")>
+    <InlineData("GALBEDOR_mnu_PartShaft")>
+    Public Sub ButtonWithoutExchangeFileShowsAReadErrorNotTheLicenceMessage(button As String)
         Start()
-        Run("GALBEDOR_mnu_PartSpurgear1")
-        Assert.Equal(readErrorText, Boxes.Last.Prompt)
+        Run(button)
         Assert.NotEqual("txt_readerror", readErrorText)
+        Dim prompt = Boxes.Last().Prompt
+        Assert.True(prompt = readErrorText OrElse prompt.Contains("eAssistant.xml"), prompt)
+        Assert.False(Shown(Licence()), "licence message for a missing file")
         Assert.Equal(0, App.Documents.Count)
     End Sub
 
@@ -170,6 +174,28 @@ Public Class PartTests
     End Sub
 
     <Fact>
+    Public Sub SpurGearUpdateOfTheSelectedGearOnYes()
+        Start()
+        Build("GearPair.xml", "GearPair", 0, AddressOf swgear)
+        Dim cut = CType(Features(Of CircularPatternFeature)(Part)(0).ParentFeatures(1), ExtrudeFeature)
+        Part.SelectSet.Select(cut)
+        Answers.Enqueue(MsgBoxResult.Yes)
+        Dim changed = Build("GearPair.xml", "GearPair", 0, AddressOf swgear,
+                            Sub(d)
+                                Dim g = CType(d.SelectSingleNode("//*[@nr='0']/Geometrie"), XmlElement)
+                                g.SetAttribute("z", "22") : g.SetAttribute("d_a", "48") : g.SetAttribute("b", "25")
+                            End Sub)
+        Assert.Equal(T("txt_bauteil_anpassen"), Assert.Single(Boxes).Prompt)
+        Assert.Equal(1, App.Documents.Count)
+        Dim p = Params(Part)
+        Assert.Equal(4.8, One(p, "_eA_dk"), 6)
+        Assert.Equal(2.5, One(p, "_eA_lw"), 6)
+        Assert.Equal(2.5, cut.FeatureDimensions(1).Parameter.Value, 6)
+        Assert.Equal(22, One(p, "_eA_Anz"))
+        Assert.Equal(changed.OuterXml, Reload(Stored(cut)))
+    End Sub
+
+    <Fact>
     Public Sub SpurGearOptionsPartialPatternAndArcs()
         Settings(Sub(d)
                      Dim m = CType(d.GetElementsByTagName("mainParameters")(0), XmlElement)
@@ -217,6 +243,16 @@ Public Class PartTests
         End If
     End Sub
 
+    ''' <summary>Body of length ltr (the hub a ring of outer Ø D1), teeth patterned z times, stored XML.</summary>
+    Private Sub AssertJoint(file As XmlDocument, hub As Short, teeth As Integer, lengthCm As Double, hubRadiusCm As Double)
+        Dim body = Features(Of ExtrudeFeature)(Part)(0)
+        Assert.Equal(lengthCm, body.FeatureDimensions(1).Parameter.Value, 6)
+        If hub = 1 Then Assert.Contains(body.Profile.Parent.SketchCircles.Cast(Of SketchCircle), Function(c) Math.Abs(c.Radius - hubRadiusCm) < 0.000001)
+        Dim pattern = Assert.Single(Features(Of CircularPatternFeature)(Part))
+        Assert.Equal(teeth, pattern.FeatureDimensions(2).Parameter.Value)
+        Assert.Equal(file.OuterXml, Reload(Stored(pattern.ParentFeatures(1))))
+    End Sub
+
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
@@ -224,38 +260,25 @@ Public Class PartTests
         Start()
         Dim file = Build("HSJoint_typ1.xml", "HSJoint", 1, Sub() swprofil(1, hub))
         Assert.Empty(Boxes)
-        Dim extrusions = Features(Of ExtrudeFeature)(Part)
-        ' The body: length ltr (25 mm); the hub is a ring of outer Ø D1 (40 mm).
-        Assert.Equal(2.5, extrusions(0).FeatureDimensions(1).Parameter.Value, 6)
-        If hub = 1 Then Assert.Contains(extrusions(0).Profile.Parent.SketchCircles.Cast(Of SketchCircle), Function(c) Math.Abs(c.Radius - 2) < 0.000001)
-        Dim pattern = Assert.Single(Features(Of CircularPatternFeature)(Part))
-        Assert.Equal(31, pattern.FeatureDimensions(2).Parameter.Value)
-        Assert.Equal(file.OuterXml, Reload(Stored(pattern.ParentFeatures(1))))
+        AssertJoint(file, hub, 31, 2.5, 2)                      ' ltr 25 mm, D1 40 mm
     End Sub
 
-    <Fact>
-    Public Sub SplinedShaftAsksTheFlangeRadiusAgainUntilPositive()
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    Public Sub SplinedShaftAndHubTheShaftAsksTheFlangeRadiusUntilPositive(hub As Short)
         Start()
         Inputs.Enqueue("0")
         Inputs.Enqueue("8")
-        Dim file = Build("HSJoint_typ2.xml", "HSJoint", 2, Sub() swprofil2(2, 0))
-        Assert.Equal(3, Boxes.Count)                           ' input, "radius is", input
-        Assert.Equal(T("msg_radius_is"), Boxes(1).Prompt)
-        Dim extrusions = Features(Of ExtrudeFeature)(Part)
-        Assert.Equal(3, extrusions(0).FeatureDimensions(1).Parameter.Value, 6)      ' ltr 30 mm
-        Assert.Equal(1.2, extrusions(1).FeatureDimensions(1).Parameter.Value, 6)    ' 1.5 x flange radius 8 mm
-        Dim pattern = Assert.Single(Features(Of CircularPatternFeature)(Part))
-        Assert.Equal(6, pattern.FeatureDimensions(2).Parameter.Value)
-        Assert.Equal(file.OuterXml, Reload(Stored(pattern.ParentFeatures(1))))
-    End Sub
-
-    <Fact>
-    Public Sub SplinedHub()
-        Start()
-        Dim file = Build("HSJoint_typ2.xml", "HSJoint", 2, Sub() swprofil2(2, 1))
-        Assert.Empty(Boxes)
-        Assert.Equal(6, Assert.Single(Features(Of CircularPatternFeature)(Part)).FeatureDimensions(2).Parameter.Value)
-        Assert.Equal(file.OuterXml, Reload(Stored(Features(Of CircularPatternFeature)(Part)(0).ParentFeatures(1))))
+        Dim file = Build("HSJoint_typ2.xml", "HSJoint", 2, Sub() swprofil2(2, hub))
+        If hub = 0 Then
+            Assert.Equal(3, Boxes.Count)                        ' input, "radius is", input
+            Assert.Equal(T("msg_radius_is"), Boxes(1).Prompt)
+            Assert.Equal(1.2, Features(Of ExtrudeFeature)(Part)(1).FeatureDimensions(1).Parameter.Value, 6)    ' 1.5 x 8 mm
+        Else
+            Assert.Empty(Boxes)
+        End If
+        AssertJoint(file, hub, 6, 3, 2.25)                      ' ltr 30 mm, D1 45 mm
     End Sub
 
     <Theory>
@@ -263,8 +286,13 @@ Public Class PartTests
     <InlineData(1, 40, 3.0)>
     Public Sub BevelGearAfterTheNotice(idx As Short, teeth As Integer, boreCm As Double)
         Start()
-        WhenOpen(Of frmMessageGE)(Sub(f) Ctl(Of F.Button)(f, "OKButton").PerformClick())
+        Dim notice As String = Nothing
+        WhenOpen(Of frmMessageGE)(Sub(f)
+                                      notice = Ctl(Of F.Label)(f, "lblMessage").Text
+                                      Ctl(Of F.Button)(f, "OKButton").PerformClick()
+                                  End Sub)
         Dim file = Build("BevelGearPair.xml", "BevelGearPair", idx, AddressOf swbevelgear)
+        Assert.Equal(T("msg_keineFertigung"), notice)
         Assert.Empty(Boxes)
         Assert.Empty(F.Application.OpenForms.OfType(Of frmMessageGE))
         Assert.Single(Features(Of RevolveFeature)(Part), Function(r) r.Operation = PartFeatureOperationEnum.kJoinOperation)

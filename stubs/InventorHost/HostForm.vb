@@ -53,7 +53,7 @@ Class HostForm
 
     Private ReadOnly app As Inventor.Application
     Private ReadOnly addIn As Inventor.ApplicationAddInServer
-    Private ReadOnly ribbonBar As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 150, .AutoScroll = True}
+    Private ReadOnly ribbonBar As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 136, .AutoScroll = True}
     Private ReadOnly modelArea As New Panel With {.Dock = DockStyle.Fill, .BackColor = Color.White, .BorderStyle = BorderStyle.FixedSingle}
     Private ReadOnly docText As New TextBox With {.Dock = DockStyle.Fill, .Multiline = True, .ReadOnly = True, .BackColor = Color.White, .ScrollBars = ScrollBars.Both, .WordWrap = False, .Font = New Font(FontFamily.GenericMonospace, 8.5F)}
     Private ReadOnly browserList As New ListBox With {.Dock = DockStyle.Bottom, .Height = 60}
@@ -154,18 +154,17 @@ Class HostForm
             ribbonBar.Controls.Add(New Label With {.Text = ribbonName & " ribbon, tab:" & vbCrLf & tab.DisplayName, .AutoSize = True, .Font = New Font(Font, FontStyle.Bold), .Margin = New Padding(3, 14, 3, 3)})
             For Each panel As Inventor.RibbonPanel In tab.RibbonPanels
                 ' Columns of up to four controls, as a ribbon panel shows them.
-                Dim columns As New FlowLayoutPanel With {.AutoSize = True, .WrapContents = False, .Location = New Point(4, 16)}
-                Dim column As FlowLayoutPanel = Nothing
-                For Each control As Inventor.CommandControl In panel.CommandControls
-                    If column Is Nothing OrElse column.Controls.Count = 4 Then
-                        column = New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .Margin = Padding.Empty}
-                        columns.Controls.Add(column)
-                    End If
-                    column.Controls.Add(MakeControl(control))
-                Next
                 Dim box As New GroupBox With {.Text = panel.DisplayName}
-                box.Controls.Add(columns)
-                box.Size = columns.PreferredSize + New Size(10, 22)
+                Dim x = 6, row = 0, columnWidth = 0
+                For Each control As Inventor.CommandControl In panel.CommandControls
+                    If row = 4 Then x += columnWidth + 4 : row = 0 : columnWidth = 0
+                    Dim button = MakeControl(control)
+                    button.Bounds = New Rectangle(x, 18 + row * 26, button.PreferredSize.Width, 24)
+                    columnWidth = Math.Max(columnWidth, button.Width)
+                    box.Controls.Add(button)
+                    row += 1
+                Next
+                box.Size = New Size(Math.Max(x + columnWidth + 6, TextRenderer.MeasureText(box.Text, box.Font).Width + 30), 18 + 4 * 26 + 6)
                 ribbonBar.Controls.Add(box)
             Next
         Next
@@ -175,7 +174,7 @@ Class HostForm
 
     Private Function MakeControl(control As Inventor.CommandControl) As Control
         Dim def = control.ButtonDefinition
-        Dim button As New Button With {.AutoSize = True, .Text = def.DisplayName, .Margin = New Padding(1), .FlatStyle = FlatStyle.System}
+        Dim button As New Button With {.AutoSize = True, .Text = def.DisplayName, .FlatStyle = FlatStyle.System}
         If control.ControlType = "Popup" Then
             button.Text &= " " & ChrW(&H25BE)
             Dim menu As New ContextMenuStrip()
@@ -226,27 +225,20 @@ Class HostForm
     Private Sub FillPickList()
         filling = True
         pickList.Items.Clear()
-        Try
-            AddPicks(app.ActiveDocument)
-        Finally
-            filling = False
-        End Try
-    End Sub
-
-    Private Sub AddPicks(doc As Object)
-        If doc Is Nothing OrElse doc.DocumentType <> Inventor.DocumentTypeEnum.kPartDocumentObject Then Return
-        Dim cd = doc.ComponentDefinition
-        For Each f In Items(cd.Features)
-            pickList.Items.Add(New Pick("Feature " & NameOf_(f), f))
-            Dim n = 0
-            For Each face In Items(Try_(Function() f.Faces))
-                n += 1
-                pickList.Items.Add(New Pick("  Face " & n & " of " & NameOf_(f), face))
+        Dim doc As Object = app.ActiveDocument
+        If doc IsNot Nothing AndAlso doc.DocumentType = Inventor.DocumentTypeEnum.kPartDocumentObject Then
+            For Each f In Items(doc.ComponentDefinition.Features)
+                pickList.Items.Add(New Pick("Feature " & NameOf_(f), f))
+                Dim faces = Items(Try_(Function() f.Faces))
+                For n = 1 To faces.Count
+                    pickList.Items.Add(New Pick("  Face " & n & " of " & NameOf_(f), faces(n - 1)))
+                Next
             Next
-        Next
-        For Each wp In Items(cd.WorkPlanes)
-            pickList.Items.Add(New Pick("Work plane " & NameOf_(wp), wp))
-        Next
+            For Each wp In Items(doc.ComponentDefinition.WorkPlanes)
+                pickList.Items.Add(New Pick("Work plane " & NameOf_(wp), wp))
+            Next
+        End If
+        filling = False
     End Sub
 
     Private Sub SelectPicked()
@@ -442,7 +434,7 @@ Class HostForm
         If p Is Nothing Then Return "?"
         Dim g = Try_(Function() p.Geometry)
         If g IsNot Nothing Then p = g
-        Dim z = Try_(Function() p.Z)
+        Dim z = If(TypeOf p Is Inventor.Point2d, Nothing, Try_(Function() p.Z))
         Return "(" & Format(Try_(Function() p.X)) & ", " & Format(Try_(Function() p.Y)) & If(z Is Nothing, "", ", " & Format(z)) & ")"
     End Function
 
