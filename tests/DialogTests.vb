@@ -1,5 +1,3 @@
-Imports System.Reflection
-Imports System.Windows.Forms
 
 ''' <summary>Jobs 13 to 15: the user data, options and about dialogs.</summary>
 Public Class DialogTests

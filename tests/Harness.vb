@@ -1,7 +1,3 @@
-Imports System.Reflection
-Imports System.Runtime.InteropServices
-Imports System.Windows.Forms
-Imports System.Xml
 Imports HarmonyLib
 
 ''' <summary>A message or input box the add-in showed.</summary>

@@ -1,4 +1,3 @@
-Imports System.Xml
 
 ''' <summary>Jobs 3 to 5: calculation modules, free modules and the help page in the browser.</summary>
 Public Class ModuleTests

@@ -1,5 +1,4 @@
 Imports F = System.Windows.Forms
-Imports System.Xml
 Imports Inventor
 
 ''' <summary>

@@ -1,4 +1,3 @@
-Imports System.Xml
 Imports Inventor
 
 ''' <summary>Job 12: the production-data table on a drawing, at the clicked point (behind the licence check).</summary>

@@ -1,4 +1,3 @@
-Imports System.Xml
 
 ''' <summary>The rules the jobs rest on: texts, number input, the exchange-file check, arcs through points.</summary>
 Public Class RuleTests

@@ -101,6 +101,26 @@ Namespace Inventor
             Return Plane.ToSketch(ModelPoint(p))
         End Function
 
+        ''' <summary>After a curve is deleted: its points that no other curve uses leave the sketch.</summary>
+        Friend Sub DropUnusedPoints(points As IEnumerable(Of SketchPoint))
+            Dim used As New HashSet(Of SketchPoint)
+            For Each l As SketchLine In SketchLines.Items
+                used.Add(l.mStart) : used.Add(l.mEnd)
+            Next
+            For Each a As SketchArc In SketchArcs.Items
+                used.Add(a.mStart) : used.Add(a.mEnd) : used.Add(a.mCenter)
+            Next
+            For Each c As SketchCircle In SketchCircles.Items
+                used.Add(c.mCenter)
+            Next
+            For Each sp As SketchSpline In SketchSplines.Items
+                used.UnionWith(sp.FitPoints)
+            Next
+            For Each p In points
+                If Not used.Contains(p) Then SketchPoints.Items.Remove(p)
+            Next
+        End Sub
+
         ''' <summary>The sketch point for a SketchPoint or Point2d argument (a Point2d gets a new point).</summary>
         Friend Function PointOf(p As Object) As SketchPoint
             If TypeOf p Is SketchPoint Then Return p
@@ -252,6 +272,7 @@ Namespace Inventor
 
         Public Sub Delete()
             Sketch.SketchLines.Items.Remove(Me)
+            Sketch.DropUnusedPoints({mStart, mEnd})
         End Sub
 
         Public Sub GetReferenceKey(ByRef ReferenceKey As Byte(), Optional KeyContext As Integer = 0)
@@ -306,6 +327,7 @@ Namespace Inventor
 
         Public Sub Delete()
             Sketch.SketchArcs.Items.Remove(Me)
+            Sketch.DropUnusedPoints({mStart, mEnd, mCenter})
         End Sub
     End Class
 
@@ -344,6 +366,7 @@ Namespace Inventor
 
         Public Sub Delete()
             Sketch.SketchCircles.Items.Remove(Me)
+            Sketch.DropUnusedPoints({mCenter})
         End Sub
     End Class
 
@@ -401,6 +424,7 @@ Namespace Inventor
 
         Public Sub Delete()
             Sketch.SketchSplines.Items.Remove(Me)
+            Sketch.DropUnusedPoints(FitPoints)
         End Sub
     End Class
 

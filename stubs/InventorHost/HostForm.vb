@@ -5,12 +5,6 @@
 ' definitions, shows the active document as text, passes clicks in the model area to the add-in
 ' as model clicks, lets the user fill the select set, lists the URLs the add-in opened, and
 ' deactivates the add-in when the window closes. It is not a CAD program: nothing is drawn.
-Imports System.IO
-Imports System.Reflection
-Imports System.Runtime.InteropServices
-Imports System.Text
-Imports System.Linq
-
 Module HostProgram
     Public Const AddInProgId As String = "DALLETOR.INVSKAddIn"
 
@@ -287,14 +281,10 @@ Class HostForm
             For Each wp In Items(Try_(Function() cd.WorkPlanes))
                 AppendAttributes(sb, wp, "Work plane " & NameOf_(wp) & ": ")
             Next
-            For Each p In Items(Try_(Function() cd.Parameters))
-                parameters.Add(Param(p, ""))
-            Next
         ElseIf doc.DocumentType = Inventor.DocumentTypeEnum.kDrawingDocumentObject Then
             For Each sheet In Items(Try_(Function() doc.Sheets))
                 sb.AppendLine("Sheet " & NameOf_(sheet) & If(sheet Is Try_(Function() doc.ActiveSheet), " (active)", ""))
                 AppendAttributes(sb, sheet, "  ")
-                AppendSketches(sb, sheet, parameters)
                 For Each table In Items(Try_(Function() sheet.CustomTables))
                     sb.AppendLine("  Table """ & Try_(Function() table.Title) & """ at " & Pt(Try_(Function() table.Position)))
                     Dim titles = Items(Try_(Function() table.Columns)).ConvertAll(Function(c) Format(Try_(Function() c.Title)))
@@ -317,7 +307,7 @@ Class HostForm
         For Each sk In sketches
             sb.AppendLine(TypeName(sk) & " " & NameOf_(sk) & If(Try_(Function() sk.PlanarEntity) Is Nothing, "", " on " & PickName(sk.PlanarEntity)))
             AppendAttributes(sb, sk, "  ")
-            For Each kind In {"SketchLines", "SketchCircles", "SketchArcs", "SketchSplines", "SketchSplines3D", "TextBoxes", "SketchPoints"}
+            For Each kind In {"SketchLines", "SketchCircles", "SketchArcs", "SketchSplines", "SketchSplines3D", "SketchPoints"}
                 Dim entities = Items(Try_(Function() CallByName(sk, kind, CallType.Get)))
                 Dim limit = If(kind = "SketchPoints", 3, 10)
                 For i = 0 To Math.Min(entities.Count, limit) - 1
@@ -348,8 +338,6 @@ Class HostForm
                     pts.Add(Pt(Try_(Function() e.Item(k))))
                 Next
                 Return kind & ", " & n & " fit points: " & String.Join(" ", pts) & If(n > 3, " ... " & Pt(Try_(Function() e.Item(n))), "")
-            Case "TextBox"
-                Return kind & " """ & Format(Try_(Function() e.FormattedText)) & """"
             Case Else
                 Return kind & " " & Pt(e)
         End Select
