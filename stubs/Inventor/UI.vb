@@ -189,6 +189,14 @@ Namespace Inventor
 
         ''' <summary>Host/test member: the started InteractionEvents, Nothing after Stop.</summary>
         Public Property ActiveInteractionEvents As InteractionEvents
+            Get
+                Return mActive
+            End Get
+            Friend Set(value As InteractionEvents)
+                mActive = value
+            End Set
+        End Property
+        Private mActive As InteractionEvents
     End Class
 
     Public Class ControlDefinitions
