@@ -44,17 +44,13 @@ Module Allgemeines
     ''' </summary>
     Public Sub OpenModul(ByVal modul As String, ByVal free As Boolean, ByVal calcType As String, ByVal calcXml As String, ByVal hsType As Short)
         Dim url As String
-        Try
-            If free Then
-                url = GetCallPathFree(modul)
-            Else
-                Dim datFile As String = SavedData(calcXml, calcType, hsType)
-                url = GetCallPathModul(modul, datFile)
-            End If
-            If url <> "" Then OpenURL(url, False)
-        Catch ex As Exception
-            MsgBox(ex.Message, , msgboxHeadline)
-        End Try
+        If free Then
+            url = GetCallPathFree(modul)
+        Else
+            Dim datFile As String = SavedData(calcXml, calcType, hsType)
+            url = GetCallPathModul(modul, datFile)
+        End If
+        If url <> "" Then OpenURL(url, False)
     End Sub
 
     ''' <summary>
@@ -66,11 +62,7 @@ Module Allgemeines
         If Not earegistered Then
             MsgBox(lang.getText("msg_data_eassistant1") & vbCrLf & lang.getText("msg_data_eassistant2"), MsgBoxStyle.Information, msgboxHeadline)
         End If
-        Try
-            Process.Start(url)
-        Catch ex As Exception
-            MsgBox(ex.Message, MsgBoxStyle.Exclamation, msgboxHeadline)
-        End Try
+        Process.Start(url)
     End Sub
 
     ''' <summary>Opens the help page from the settings (eassistanthelp).</summary>

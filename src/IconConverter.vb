@@ -13,15 +13,7 @@ Friend Class IconConverter
         MyBase.New("00000000-0000-0000-0000-000000000000")
     End Sub
 
-    ''' <summary>
-    ''' Returns Nothing when the picture cannot be made (no OLE, as under Mono), so the button is
-    ''' still created, without an icon.
-    ''' </summary>
     Public Function GetIconDisp(ByVal image As System.Drawing.Image) As Inventor.IPictureDisp
-        Try
-            Return GetIPictureDispFromPicture(image)
-        Catch ex As Exception
-            Return Nothing
-        End Try
+        Return GetIPictureDispFromPicture(image)
     End Function
 End Class
