@@ -44,6 +44,14 @@ Public Class LoadTests
         Assert.Contains("GALBEDOR_MenuPopupCmdBar", App.UserInterfaceManager.Environments("DLxDrawingEnvironment").AdditionalVisibleRibbonTabs)
     End Sub
 
+    <Fact>
+    Public Sub LoadInTheSettingsLanguageGivesItsLabels()
+        Settings(Sub(d) CType(d.GetElementsByTagName("language")(0), XmlElement).SetAttribute("active", "english"))
+        Start()
+        Assert.Equal("en", langtype)
+        Assert.Equal("Shaft", App.CommandManager.ControlDefinitions("GALBEDOR_mnuShaft").DisplayName)
+    End Sub
+
     <Theory>
     <InlineData(16, "17")>
     <InlineData(19, "18")>
