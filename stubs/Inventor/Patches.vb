@@ -11,11 +11,6 @@
 '    through it, and under Mono on Linux that call fails. The prefix records the URL in
 '    Browser.Urls, raises Browser.UrlOpened and skips the real call (it returns Nothing).
 
-Imports System.Diagnostics
-Imports System.Reflection
-Imports System.Runtime.InteropServices
-Imports HarmonyLib
-
 Namespace Inventor
 
     ''' <summary>Part of the stand-in environment, not of Inventor's API: the URLs the add-in opened.</summary>
