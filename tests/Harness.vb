@@ -122,28 +122,25 @@ Module H
 
     ''' <summary>Runs act on the first open form of type TForm as soon as it is shown (also inside ShowDialog).</summary>
     Public Sub WhenOpen(Of TForm As Form)(act As Action(Of TForm))
-        Dim tm As New Timer With {.Interval = 50}
-        timers.Add(tm)
-        AddHandler tm.Tick, Sub()
-                                Dim f = Application.OpenForms.OfType(Of TForm)().FirstOrDefault()
-                                If f Is Nothing Then Return
-                                tm.Stop()
-                                tm.Dispose()
-                                act(f)
-                            End Sub
-        tm.Start()
+        WhenThere(Function() Application.OpenForms.OfType(Of TForm)().FirstOrDefault(), act)
     End Sub
 
     ''' <summary>Clicks the model at (x, y) once the add-in waits for a click.</summary>
     Public Sub ClickWhenAsked(app As Inventor.Application, x As Double, y As Double)
+        WhenThere(Function() app.CommandManager.ActiveInteractionEvents,
+                  Sub(ie) ie.MouseEvents.RaiseClick(app.TransientGeometry.CreatePoint(x, y, 0)))
+    End Sub
+
+    ''' <summary>A WinForms timer (it ticks inside modal loops too) runs act once find gives something.</summary>
+    Private Sub WhenThere(Of T As Class)(find As Func(Of T), act As Action(Of T))
         Dim tm As New Timer With {.Interval = 50}
         timers.Add(tm)
         AddHandler tm.Tick, Sub()
-                                Dim ie = app.CommandManager.ActiveInteractionEvents
-                                If ie Is Nothing Then Return
+                                Dim found = find()
+                                If found Is Nothing Then Return
                                 tm.Stop()
                                 tm.Dispose()
-                                ie.MouseEvents.RaiseClick(app.TransientGeometry.CreatePoint(x, y, 0))
+                                act(found)
                             End Sub
         tm.Start()
     End Sub
