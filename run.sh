@@ -8,10 +8,10 @@ cd "$(dirname "$0")"
 root=$PWD
 run=$root/.run
 mkdir -p "$run/home" "$run/temp"
-in_run() {
-  env -u XDG_CONFIG_HOME MONO_IOMAP=all HOME="$run/home" TEMP="$run/temp" temp="$run/temp" TMP="$run/temp" tmp="$run/temp" \
-    xvfb-run -a -s "-screen 0 1280x1024x24" "$@"
+in_env() {
+  env -u XDG_CONFIG_HOME MONO_IOMAP=all HOME="$run/home" TEMP="$run/temp" temp="$run/temp" TMP="$run/temp" tmp="$run/temp" "$@"
 }
+in_run() { in_env xvfb-run -a -s "-screen 0 1280x1024x24" "$@"; }
 case "${1:-test}" in
   test)
     dotnet build tests/DALLETOR.Tests.vbproj -nologo -v q
@@ -28,6 +28,7 @@ case "${1:-test}" in
   start)
     dotnet build stubs/InventorHost/InventorHost.vbproj -nologo -v q
     cd stubs/InventorHost/bin/Debug
-    in_run mono InventorHost.exe ;;
+    # On the display that is set; under xvfb-run only where there is none.
+    if [ -n "${DISPLAY:-}" ]; then in_env mono InventorHost.exe; else in_run mono InventorHost.exe; fi ;;
   *) echo "usage: $0 test|start" >&2; exit 2 ;;
 esac
