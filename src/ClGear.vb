@@ -229,7 +229,7 @@ Friend Class ClGear
                         p_x = 0
                         schraegungsrichtung = False
                         fase = 0
-                        m_t = m
+                        m_t = XML.getAttrValuedbl(objNode(k), "m")
                     Else
                         beta = XML.getAttrValuedbl(objNode(k), "beta")
                         p_x = XML.getAttrValuedbl(objNode(k), "p_x")
@@ -311,7 +311,7 @@ Friend Class ClGear
 
         ' Same roll length taken at d_Ffmax. Example: d_Ffmax 52 and d_b 40 give sqrt(676 − 400) ≈
         ' 16.61.
-        If (System.Math.Abs(d_Ff) > System.Math.Abs(d_b)) Then
+        If (System.Math.Abs(d_Ffmax) > System.Math.Abs(d_b)) Then
             LFf = System.Math.Sqrt((d_Ffmax / 2) ^ 2 - (d_b / 2) ^ 2)
         Else
             LFf = 0
@@ -535,9 +535,7 @@ Friend Class ClGear
                     If objNode(k).ParentNode.Name = "Gear" Then
                         If objNode(k).ParentNode.Attributes.GetNamedItem("nr").Value = gearnr Then
                             itemNode = objNode(k)
-                            ' A tragfaehigkeit node with only one attribute gives none of rho_F,
-                            ' rauhtiefeFlanke or rauhtiefeFuss.
-                            If itemNode.Attributes.Count > 1 Then
+                            If itemNode.Attributes.Count > 0 Then
                                 For i As Integer = 0 To itemNode.Attributes.Count - 1
                                     Dim NodeValue As String = itemNode.Attributes.Item(i).Name
                                     If NodeValue = "rho_F" Then
@@ -771,7 +769,7 @@ Friend Class ClGear
             For k = 0 To objNode.Count - 1
                 ' If a segment name occurs twice, the later one wins. The segments are joined
                 ' below in a fixed order, not in file order.
-                If (objNode(k).ParentNode.Attributes.GetNamedItem("nr").Value = gearnr And objNode(0).HasChildNodes) Then 'gearnr=0 -first gear acc to meaning of the  gearpair, gearnr=1 -second gear of gearpair
+                If (objNode(k).ParentNode.Attributes.GetNamedItem("nr").Value = gearnr And objNode(k).HasChildNodes) Then 'gearnr=0 -first gear acc to meaning of the  gearpair, gearnr=1 -second gear of gearpair
                     For i As Integer = 0 To objNode(k).ChildNodes.Count - 1
                         If (objNode(k).ChildNodes(i).Name = "Kopfgerade") Then
                             Kopfgerade = objNode(k).ChildNodes(i).ChildNodes

@@ -174,13 +174,14 @@ Friend Class ClLine
     End Function
 
     Public Function parallelTo(ByVal line As ClLine) As Boolean
-        'This function returns true if the lines have the same y and m values
+        'This function returns true if the lines have the same y and m values, or are both
+        'vertical lines (y is not 0 for both)
         '(they are parallel or the same line)
         'This functions returns false otherwise
 
         parallelTo = False
         ' b is not compared, so two horizontal lines at different heights count as parallel.
-        If line.yVal = Me.y And line.mVal = Me.m Then
+        If (line.yVal = Me.y Or (line.yVal <> 0 And Me.y <> 0)) And line.mVal = Me.m Then
             parallelTo = True
         End If
     End Function

@@ -41,9 +41,9 @@ Module XML
 
 
         If DatFileName = "" Then
-            callPath = basePath & "AppletProjectManager.html?AGBAkzeptiert=true&userName=" & user & "&password=" & password & "&modulName=" & internname
+            callPath = basePath & "AppletProjectManager.html?AGBAkzeptiert=true&userName=" & Uri.EscapeDataString(user) & "&password=" & Uri.EscapeDataString(password) & "&modulName=" & internname
         Else
-            callPath = basePath & "AppletProjectManager.html?AGBAkzeptiert=true&userName=" & user & "&password=" & password & "&modulName=" & internname & "&localFile=" & DatFileName
+            callPath = basePath & "AppletProjectManager.html?AGBAkzeptiert=true&userName=" & Uri.EscapeDataString(user) & "&password=" & Uri.EscapeDataString(password) & "&modulName=" & internname & "&localFile=" & DatFileName
         End If
 
         Return callPath
@@ -180,6 +180,12 @@ Module XML
                 If (Not node2(0) Is Nothing) Then
                     user = node2(0).Attributes.GetNamedItem("username").Value
                     password = node2(0).Attributes.GetNamedItem("password").Value
+                    ' SetUserData stores the password protected for this Windows user; a file written
+                    ' before that holds it as typed, and it is taken as it stands.
+                    Try
+                        password = System.Text.Encoding.UTF8.GetString(System.Security.Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(password), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
+                    Catch ex As Exception
+                    End Try
                 End If
 
 
@@ -237,7 +243,8 @@ Module XML
             'neue user Node
             xElement = objINIXML.CreateElement("user")
             xElement.SetAttribute("username", usr)
-            xElement.SetAttribute("password", pw)
+            ' The password is stored protected for this Windows user, not as typed.
+            xElement.SetAttribute("password", Convert.ToBase64String(System.Security.Cryptography.ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(pw), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser)))
             addedNode = xRoot.AppendChild(xElement)
 
             'XML speichern 
@@ -844,16 +851,16 @@ Err:
             node = objINIXML.GetElementsByTagName("mainParameters")
 
             If Not node(0) Is Nothing Then
-                node(0).Attributes.GetNamedItem("accuracy").InnerText = testdezimal(acc)
+                CType(node(0), System.Xml.XmlElement).SetAttribute("accuracy", testdezimal(acc))
             End If
             If Not node(0) Is Nothing Then
-                node(0).Attributes.GetNamedItem("useToothCount").InnerText = useToothCount
+                CType(node(0), System.Xml.XmlElement).SetAttribute("useToothCount", useToothCount)
             End If
             If Not node(0) Is Nothing Then
-                node(0).Attributes.GetNamedItem("toothCount").InnerText = toothCount
+                CType(node(0), System.Xml.XmlElement).SetAttribute("toothCount", toothCount)
             End If
             If Not node(0) Is Nothing Then
-                node(0).Attributes.GetNamedItem("connectionType").InnerText = connectionType
+                CType(node(0), System.Xml.XmlElement).SetAttribute("connectionType", connectionType)
             End If
 
             'XML speichern 

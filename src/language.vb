@@ -46,7 +46,6 @@ Friend Class language
             For Ins = 0 To languageCode - 1
                 kSep = InStr(kSep + 1, getText, ";")
             Next Ins
-            If kSep = 0 Then kSep = 1
             kLen = InStr(kSep + 1, getText, ";") - 1
             If kLen = -1 Then
                 kLen = Len(getText)

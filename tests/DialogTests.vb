@@ -21,7 +21,8 @@ Public Class DialogTests
         Ctl(Of CheckBox)(f, "cbPermanent").Checked = True
         Ctl(Of Button)(f, "OKButton").PerformClick()
         Assert.Empty(Application.OpenForms.OfType(Of Userdata))
-        Assert.Equal({"anna.b", "pw1"}, {Attr(SettingsDoc(), "user", "username"), Attr(SettingsDoc(), "user", "password")})
+        Assert.Equal("anna.b", Attr(SettingsDoc(), "user", "username"))
+        Assert.DoesNotContain("pw1", File.ReadAllText(SettingsFile))  ' stored protected, not as typed
         Start()                                               ' the next load reads them
         f = OpenDialog(Of Userdata)("GALBEDOR_mnu_Userdata")
         Assert.Equal({"anna.b", "pw1"}, {Ctl(Of TextBox)(f, "tfUser").Text, Ctl(Of TextBox)(f, "tfPassword").Text})
@@ -55,6 +56,21 @@ Public Class DialogTests
         Assert.Equal("3", Ctl(Of TextBox)(f, "tfToothCount").Text)
         Assert.True(Ctl(Of CheckBox)(f, "cbUseToothCount").Checked)
         Assert.Equal(1, Ctl(Of ComboBox)(f, "cbPunkteVerbinden").SelectedIndex)
+    End Sub
+
+    <Fact>
+    Public Sub OptionsAreSavedToASettingsFileWithoutTheOptionalAttributes()
+        Settings(Sub(d)
+                     For Each a In {"accuracy", "toothCount", "useToothCount", "connectionType"}
+                         CType(d.GetElementsByTagName("mainParameters")(0), XmlElement).RemoveAttribute(a)
+                     Next
+                 End Sub)
+        Start()
+        Dim f = OpenDialog(Of frmOptions)("GALBEDOR_mnu_Options")
+        Ctl(Of TextBox)(f, "tfToothCount").Text = "3"
+        Ctl(Of Button)(f, "OKButton").PerformClick()
+        Assert.Empty(Boxes)
+        Assert.Equal("3", Attr(SettingsDoc(), "mainParameters", "toothCount"))
     End Sub
 
     <Fact>

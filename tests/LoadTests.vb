@@ -65,11 +65,14 @@ Public Class LoadTests
     End Sub
 
     <Fact>
-    Public Sub UnloadRemovesTheTabFromBothRibbons()
+    Public Sub UnloadRemovesTheTabFromBothRibbonsAndTheNextSessionBuildsItAgain()
         Start()
         AddIn.Deactivate()
-        AddIn = Nothing
         Assert.Null(Tab("Part"))
         Assert.Null(Tab("Drawing"))
+        App = New Inventor.Application()                  ' the next session: FirstTime is False
+        AddIn.Activate(New Inventor.ApplicationAddInSite(App), False)
+        Assert.NotNull(Tab("Part"))
+        Assert.NotNull(Tab("Drawing"))
     End Sub
 End Class

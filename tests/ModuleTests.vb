@@ -21,7 +21,7 @@ Public Class ModuleTests
 
     <Fact>
     Public Sub CalculationModuleGetsUserPasswordModuleNameAndTheStoredCalculation()
-        WithUser("tester", "secret")
+        WithUser("tester", "se&c ret")
         Start()
         BuildShaft()
         Answers.Enqueue(MsgBoxResult.Yes)                  ' open the calculation stored in the part
@@ -29,7 +29,7 @@ Public Class ModuleTests
         Assert.True(Shown(T("msg_opencalcfrompart")))
         Dim url = Assert.Single(Inventor.Browser.Urls)
         Dim modul = Attr(SettingsDoc(), "calculation", "shaft")
-        Dim prefix = BasePath() & "AppletProjectManager.html?AGBAkzeptiert=true&userName=tester&password=secret&modulName=" & modul & "&localFile="
+        Dim prefix = BasePath() & "AppletProjectManager.html?AGBAkzeptiert=true&userName=tester&password=se%26c%20ret&modulName=" & modul & "&localFile="
         Assert.StartsWith(prefix, url)
         Dim local As New XmlDocument
         local.Load(url.Substring(prefix.Length).Replace("\", "/"))

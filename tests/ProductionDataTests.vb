@@ -42,4 +42,14 @@ Public Class ProductionDataTests
         Next
         Assert.True(found, key & " is in no table cell")
     End Sub
+
+    <Fact>
+    Public Sub SplineTableGivesItsModuleAsTransverseModule()
+        Start()
+        Exchange("Zahnwelle.xml")
+        fileError = False
+        gear = New ClGear
+        Assert.True(PartDataFile("Zahnwelle", 1, ""))
+        Assert.Equal("2", GetTableData("gear_m_t"))
+    End Sub
 End Class

@@ -6,7 +6,7 @@ Public Class RuleTests
     <Fact>
     Public Sub LanguagePicksTheColumnOfTheLanguageCode()
         Dim ini = Path.Combine(TempDir, "language-test.ini")
-        File.WriteAllText(ini, "[language]" & vbLf & "ColumnName=;de;en" & vbLf & "house=;Haus;house" & vbLf & "half=;nur deutsch;" & vbLf)
+        File.WriteAllText(ini, "[language]" & vbLf & "ColumnName=de;en" & vbLf & "house=Haus;house" & vbLf & "half=nur deutsch;" & vbLf & "solo=allein" & vbLf)
         Dim text = Function(code As String, key As String)
                        Dim l As New language
                        l.Init(ini, code)
@@ -16,7 +16,16 @@ Public Class RuleTests
         Assert.Equal("house", text("en", "house"))
         Assert.Equal("Haus", text("fr", "house"))          ' unknown code: the first language
         Assert.Equal("half", text("en", "half"))           ' empty column: the key itself
+        Assert.Equal("allein", text("en", "solo"))         ' missing column: the first language
         Assert.Equal("missing", text("de", "missing"))     ' missing key: the key itself
+    End Sub
+
+    <Fact>
+    Public Sub ClLineVerticalLinesAreParallel()
+        Dim vertical = Function(x As Double) New ClLine(New ClGearPoint(x, 0), New ClGearPoint(x, 1))
+        Assert.Null(vertical(2).intersection(vertical(5)))
+        Dim p = vertical(2).intersection(New ClLine(New ClGearPoint(0, 1), New ClGearPoint(1, 2)))
+        Assert.Equal({2.0, 3.0}, {p.x, p.y})
     End Sub
 
     <Fact>

@@ -553,10 +553,9 @@ Namespace DALLETOR
             ' Drawing Ribbon is DLxDrawingEnvironment
 
             ' Create a RibbonTab with its RibbonPanels on the Part and Drawing ribbons
-            If FirstTime Then
-                ' Ribbon layout is built only when FirstTime is True. On later loads the
-                ' definitions above are still recreated, so the handlers bind to the named
-                ' controls again.
+            ' Deactivate deletes the tab, so the ribbon layout is built at every load, not only
+            ' when FirstTime is True.
+            If True Then
                 Dim i As Short
                 objCol = invApp.TransientObjects.CreateObjectCollection()
                 ' Pass 0 builds on the Part ribbon and pass 1 on the Drawing ribbon. Each pass
@@ -1531,7 +1530,8 @@ Namespace DALLETOR
             ' das AddIn ist dann in der Lage das AddOn zu entladen und alle Objkte wieder freizugeben, ohne Probleme zu erzeugen
             On Error Resume Next
             Dim Forma As System.Windows.Forms.Form
-            For Each Forma In My.Application.OpenForms
+            ' A copy is run through, because each Close takes its form out of OpenForms.
+            For Each Forma In New System.Collections.ArrayList(My.Application.OpenForms)
                 Forma.Close()
             Next
         End Sub
