@@ -441,6 +441,11 @@ ende:
             ShaftSketch = Nothing
         End If
 
+        If Not Selection Is Nothing Then
+            Marshal.ReleaseComObject(Selection)
+            Selection = Nothing
+        End If
+
         If Not transGeom Is Nothing Then
             Marshal.ReleaseComObject(transGeom)
             transGeom = Nothing
@@ -490,6 +495,21 @@ ende:
         If Not oCam Is Nothing Then
             Marshal.ReleaseComObject(oCam)
             oCam = Nothing
+        End If
+
+        If Not attset Is Nothing Then
+            Marshal.ReleaseComObject(attset)
+            attset = Nothing
+        End If
+
+        If Not Att Is Nothing Then
+            Marshal.ReleaseComObject(Att)
+            Att = Nothing
+        End If
+
+        If Not revolvetemp Is Nothing Then
+            Marshal.ReleaseComObject(revolvetemp)
+            revolvetemp = Nothing
         End If
 
         If Not SketchPointList Is Nothing Then
