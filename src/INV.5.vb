@@ -144,7 +144,7 @@ Partial Module INV
                             If antwort = MsgBoxResult.Yes Then
                                 invpart = InvApp.Documents.Add(DocumentTypeEnum.kPartDocumentObject, InvApp.GetTemplateFile(DocumentTypeEnum.kPartDocumentObject))
                             ElseIf antwort = MsgBoxResult.No Then
-                                Exit Sub
+                                GoTo Beginn
                             End If
                         End If
 
@@ -152,8 +152,9 @@ Partial Module INV
                             If bfrmOffset = False Then
                                 offsetDialog = New frmOffset
                                 offsetDialog.ShowDialog()
+                                offsetDialog.Dispose()
                                 If abbruch = True Then
-                                    Exit Sub
+                                    GoTo Beginn
                                 End If
                             End If
                         End If
@@ -395,42 +396,39 @@ Partial Module INV
                 ' point otherwise.
                 If TypeOf selobj Is Face Then
                     If Abs(selobj.Geometry.Normal.x) = 1 Then
+                        planepoint = selobj.Geometry.RootPoint
                         For kantenNr As Object = 1 To selobj.Edges.Count
                             If selobj.Edges(kantenNr).CurveType = CurveTypeEnum.kCircleCurve Then
                                 planepoint = selobj.Edges(kantenNr).Geometry.Center
-                            Else
-                                planepoint = selobj.Geometry.RootPoint
                             End If
-                            startpunkty = planepoint.Y
-                            startpunktx = planepoint.Z
-                            oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, tg.CreateUnitVector(selobj.Geometry.Normal.x, selobj.Geometry.Normal.y, selobj.Geometry.Normal.z), True)
                         Next
+                        startpunkty = planepoint.Y
+                        startpunktx = planepoint.Z
+                        oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, tg.CreateUnitVector(selobj.Geometry.Normal.x, selobj.Geometry.Normal.y, selobj.Geometry.Normal.z), True)
                     End If
 
                     If Abs(selobj.Geometry.Normal.y) = 1 Then
+                        planepoint = selobj.Geometry.RootPoint
                         For kantenNr As Object = 1 To selobj.Edges.Count
                             If selobj.Edges(kantenNr).CurveType = CurveTypeEnum.kCircleCurve Then
                                 planepoint = selobj.Edges(kantenNr).Geometry.Center
-                            Else
-                                planepoint = selobj.Geometry.RootPoint
                             End If
-                            startpunkty = planepoint.X
-                            startpunktx = planepoint.Z
-                            oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, tg.CreateUnitVector(selobj.Geometry.Normal.x, selobj.Geometry.Normal.y, selobj.Geometry.Normal.z), True)
                         Next
+                        startpunkty = planepoint.X
+                        startpunktx = planepoint.Z
+                        oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, tg.CreateUnitVector(selobj.Geometry.Normal.x, selobj.Geometry.Normal.y, selobj.Geometry.Normal.z), True)
                     End If
 
                     If Abs(selobj.Geometry.Normal.z) = 1 Then
+                        planepoint = selobj.Geometry.RootPoint
                         For kantenNr As Object = 1 To selobj.Edges.Count
                             If selobj.Edges(kantenNr).CurveType = CurveTypeEnum.kCircleCurve Then
                                 planepoint = selobj.Edges(kantenNr).Geometry.Center
-                            Else
-                                planepoint = selobj.Geometry.RootPoint
                             End If
-                            startpunkty = planepoint.X
-                            startpunktx = planepoint.Y
-                            oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, tg.CreateUnitVector(selobj.Geometry.Normal.x, selobj.Geometry.Normal.y, selobj.Geometry.Normal.z), True)
                         Next
+                        startpunkty = planepoint.X
+                        startpunktx = planepoint.Y
+                        oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, tg.CreateUnitVector(selobj.Geometry.Normal.x, selobj.Geometry.Normal.y, selobj.Geometry.Normal.z), True)
                     End If
                 ElseIf TypeOf selobj Is WorkPlane Then
                     planepoint = selobj.Plane.RootPoint
@@ -666,8 +664,9 @@ Partial Module INV
                 Err.Clear()
             End If
         End Try
-' Both the normal path and the jump from the reuse branch end here. Only the .NET references are
-' released; the documents and features stay in Inventor.
+' The normal path, the jump from the reuse branch and the early stops (No to the version
+' prompt, a cancelled offset dialog) end here. Only the .NET references are released; the
+' documents and features stay in Inventor.
 Beginn:
         If gear.beta <> 0 Then
             connectionType = i

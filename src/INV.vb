@@ -97,12 +97,15 @@ Partial Module INV
                     SetEndAttrib(True)
                 Else
                     If userstyle = True Then
+                        ' The box is placed first, so a texth of 0 can take its fitted height
+                        ' before the styled text is written.
+                        ctext = oSketch.TextBoxes.AddFitted(tg.CreatePoint2d(posx, posy), getprop(notename, InvApp.ActiveDocument))
                         If texth = 0 Then
                             texth = ctext.FittedTextHeight
                         End If
 
                         textstr = "<StyleOverride Font='" & fontname & "' Bold='" & bold & "' Italic='" & italic & "' Underline='" & underlined & "' FontSize='" & texth & "'>" & getprop(notename, InvApp.ActiveDocument) & "</StyleOverride>"
-                        ctext = oSketch.TextBoxes.AddFitted(tg.CreatePoint2d(posx, posy), textstr)
+                        ctext.FormattedText = textstr
                     Else
                         ctext = oSketch.TextBoxes.AddFitted(tg.CreatePoint2d(posx, posy), getprop(notename, InvApp.ActiveDocument))
                         If texth = 0 Then
@@ -310,14 +313,14 @@ ErrorHandler:
                                     ' 36 is vbYesNo plus vbQuestion.
                                     If MsgBox(lang.getText("msg_opencalcfrompart"), 36, lang.getText("msg_loadcalc")) = vbYes Then
                                         loaddataCAD = AttValue.Value
-                                        Exit Function
+                                        GoTo Aufraeumen
                                     Else
                                         loaddataCAD = "---"
-                                        Exit Function
+                                        GoTo Aufraeumen
                                     End If
                                 Else
                                     loaddataCAD = "---"
-                                    Exit Function
+                                    GoTo Aufraeumen
                                 End If
 
 
@@ -327,14 +330,14 @@ ErrorHandler:
                                 ' is loaded without asking.
                                 If FromDrawing = True Then
                                     loaddataCAD = AttValue.Value
-                                    Exit Function
+                                    GoTo Aufraeumen
                                 Else
                                     If MsgBox(lang.getText("msg_opencalcfrompart"), 36, lang.getText("msg_loadcalc")) = vbYes Then
                                         loaddataCAD = AttValue.Value
-                                        Exit Function
+                                        GoTo Aufraeumen
                                     Else
                                         loaddataCAD = "---"
-                                        Exit Function
+                                        GoTo Aufraeumen
                                     End If
                                 End If
                             End If
@@ -357,10 +360,10 @@ ErrorHandler:
                         End Select
 
                         loaddataCAD = "BREAK"
-                        Exit Function
+                        GoTo Aufraeumen
                     Else
                         loaddataCAD = "---"
-                        Exit Function
+                        GoTo Aufraeumen
                     End If
 
 
@@ -378,6 +381,9 @@ ErrorHandler:
                                     Else
                                         loaddataCAD = "---"
                                     End If
+                                    ' The only match is answered; a later entry of another kind
+                                    ' must not overwrite that answer.
+                                    Exit For
                                 Else
                                     loaddataCAD = "---"
                                 End If
@@ -400,6 +406,8 @@ ErrorHandler:
             End If
         End If
 
+' The answered cases above jump here, so the references are released on every normal exit.
+Aufraeumen:
         If Not oCadDoc Is Nothing Then
             Marshal.ReleaseComObject(oCadDoc)
             oCadDoc = Nothing

@@ -413,9 +413,11 @@ Partial Module INV
                         End If
                     End If
                 Next
-                ' Columns are removed only after every column has been filled and justified.
+                ' Columns are removed only after every column has been filled and justified. The
+                ' hidden ids are in column order, so they are taken from the last back, and a
+                ' deletion never shifts a column still to be deleted.
                 If listGridZellen.Count > 0 Then
-                    For columnCounter = 0 To listGridZellen.Count - 1
+                    For columnCounter = listGridZellen.Count - 1 To 0 Step -1
                         For rowCounter = 1 To anzahlSpalten
                             If listGridZellen.Item(columnCounter) = columnNodes.Item(rowCounter - 1).Attributes.GetNamedItem("id").Value Then
                                 gesTable.Columns.Item(rowCounter).Delete()

@@ -83,6 +83,20 @@ Public Class ModuleTests
     End Sub
 
     <Fact>
+    Public Sub StoredJointOfTheAskedKindIsKeptWhenAnotherKindFollows()
+        Start()
+        Exchange("HSJoint_typ1.xml")
+        profil = New ClProfil
+        Assert.True(PartDataFile("HSJoint", 1, ""))
+        swprofil(1, 0)
+        Dim spline As New XmlDocument
+        spline.Load(Path.Combine(DataDir, "HSJoint_typ2.xml"))
+        savedatatoCAD(App, Part, Part.ComponentDefinition.Features.Cast(Of Object).Last(), spline)
+        Answers.Enqueue(MsgBoxResult.Yes)
+        Assert.Contains(" typ=""1""", loaddataCAD("HSJoint", 1, False))
+    End Sub
+
+    <Fact>
     Public Sub FreeModuleOpensItsPage()
         Start()                                           ' shipped settings: no user
         Run("GALBEDOR_mnu_FitCalculation")

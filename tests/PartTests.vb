@@ -242,6 +242,30 @@ Public Class PartTests
         End If
     End Sub
 
+    <Fact>
+    Public Sub HelicalGearOnASelectedPlaneCancelledKeepsTheConnectionType()
+        Settings(Sub(d) CType(d.GetElementsByTagName("mainParameters")(0), XmlElement).SetAttribute("connectionType", "1"))
+        Start()
+        App.Documents.Add(DocumentTypeEnum.kPartDocumentObject)
+        Part.SelectSet.Select(Part.ComponentDefinition.WorkPlanes(3))
+        WhenOpen(Of frmOffset)(Sub(f) Ctl(Of F.Button)(f, "CancelButton_Renamed").PerformClick())
+        Build("PlanetaryGearTrain.xml", "PlanetaryGearTrain", 0, AddressOf swgear)
+        Assert.Equal(1, connectionType)
+    End Sub
+
+    <Fact>
+    Public Sub SpurGearOnASelectedFaceWithABoreAddsOneAxis()
+        Start()
+        Build("GearPair.xml", "GearPair", 0, AddressOf swgear)
+        Dim face = Features(Of ExtrudeFeature)(Part)(0).Faces(1)
+        Assert.Equal(2, face.Edges.Count)                       ' outer circle and bore
+        Part.SelectSet.Select(face)
+        Dim axes = Part.ComponentDefinition.WorkAxes.Count
+        WhenOpen(Of frmOffset)(Sub(f) Ctl(Of F.Button)(f, "OKButton").PerformClick())
+        Build("GearPair.xml", "GearPair", 0, AddressOf swgear)
+        Assert.Equal(axes + 1, Part.ComponentDefinition.WorkAxes.Count)
+    End Sub
+
     ''' <summary>Body of length ltr (the hub a ring of outer Ø D1), teeth patterned z times, stored XML.</summary>
     Private Sub AssertJoint(file As XmlDocument, hub As Short, teeth As Integer, lengthCm As Double, hubRadiusCm As Double)
         Dim body = Features(Of ExtrudeFeature)(Part)(0)

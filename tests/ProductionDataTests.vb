@@ -42,4 +42,23 @@ Public Class ProductionDataTests
         Next
         Assert.True(found, key & " is in no table cell")
     End Sub
+
+    <Fact>
+    Public Sub TemplateWithTwoHiddenColumnsLeavesTheOtherTwo()
+        Start()
+        Dim tpl As New XmlDocument
+        tpl.Load(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Manufacturingdata.xml"))
+        CType(tpl.SelectSingleNode("//COLUMN[@id='1']"), XmlElement).SetAttribute("visible", "false")
+        IO.Directory.CreateDirectory(SettingsDir)
+        tpl.Save(IO.Path.Combine(SettingsDir, "Manufacturingdata.xml"))
+        Exchange("GearPair.xml")
+        fileError = False
+        gear = New ClGear
+        Assert.True(PartDataFile("GearPair", 0, ""))
+        ClickWhenAsked(App, 12, 8)
+        SetProdProperty(0)
+        Assert.Equal(T("select_insert_point"), Assert.Single(Boxes).Prompt)
+        Dim table = Assert.Single(CType(App.ActiveDocument, DrawingDocument).ActiveSheet.CustomTables.Cast(Of CustomTable))
+        Assert.Equal({T("tab_col_designation"), T("tab_col_value")}, table.Columns.Cast(Of Column).Select(Function(c) c.Title))
+    End Sub
 End Class
