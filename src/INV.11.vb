@@ -258,7 +258,7 @@ Partial Module INV
                 For p = 0 To arrayLength - 1
                     memory1 = pfadArray(p, richtungsArray(1))
                     memory2 = pfadArray(p, richtungsArray(2))
-                    If richtung = -1 Then
+                    If richtung = 1 Then
                         pfadArray(p, richtungsArray(1)) = memory1 * Math.Cos(Math.PI / 2) + memory2 * Math.Sin(Math.PI / 2)
                         pfadArray(p, richtungsArray(2)) = memory2 * Math.Cos(Math.PI / 2) - memory1 * Math.Sin(Math.PI / 2)
                     Else

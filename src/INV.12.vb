@@ -391,8 +391,8 @@ Partial Module INV
                     Dim StoreY2 As Double
                     storeX2 = pfadArray(x, richtungsArray(1))
                     StoreY2 = pfadArray(x, richtungsArray(2))
-                    ' richtung = -1 gives (b, -a); any other value gives (-b, a).
-                    If richtung = -1 Then
+                    ' richtung = 1 gives (b, -a); any other value gives (-b, a).
+                    If richtung = 1 Then
                         'Weil bei "rechts gedrehten Zahnrädern" die Pfeilrichtung oben war>somit richtung* immer drehen - als +
                         pfadArray(x, richtungsArray(1)) = (storeX2 * (Cos(PI / 2)) + StoreY2 * (Sin(PI / 2)))
                         pfadArray(x, richtungsArray(2)) = (StoreY2 * (Cos(PI / 2)) - storeX2 * (Sin(PI / 2)))

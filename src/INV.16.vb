@@ -91,12 +91,11 @@ Partial Module INV
 
             partCompDef = l_oPartDoc.ComponentDefinition
             ' neue Skizze im Teil erzeugen
-            If Not TypeOf InvApp.ActiveEditObject Is Sketch Then
-                oSketch = partCompDef.Sketches.Add(partCompDef.WorkPlanes.Item(3), False)
-            Else
-                oSketch = CType(InvApp.ActiveEditObject, PlanarSketch)
-                oSketch.ExitEdit()
+            ' Always on work plane 3: the teeth and the bore below are placed about fixed axes.
+            If TypeOf InvApp.ActiveEditObject Is Sketch Then
+                CType(InvApp.ActiveEditObject, PlanarSketch).ExitEdit()
             End If
+            oSketch = partCompDef.Sketches.Add(partCompDef.WorkPlanes.Item(3), False)
             oSketchLines = oSketch.SketchLines
             oSketchPoints = oSketch.SketchPoints
             ' Aufgabe der Skizzen

@@ -390,7 +390,7 @@ Partial Module INV
             swCollection.Add(swExtrudeDef2)
         Else
 
-            beta1 = Atan((u3 / v3))
+            beta1 = Atan((u3 / v3)) * 180 / Pi()
             sPoint1(0) = Kreise.Add(tg.CreatePoint2d(u3, v3), False)
             sPoint1(1) = Kreise.Add(tg.CreatePoint2d(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180)), False)
             line3 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))

@@ -517,20 +517,20 @@ Partial Module INV
                     objArcArray(0) = sketch.SketchArcs.AddByCenterStartEndPoint(cp1, skpointClose(1), skpointClose(0), True)
                     If connectionType = 1 Then
                         If startEvCCW = True Then
-                            objArcArray(0).EndSketchPoint.Merge(objArcArray(3).StartSketchPoint)
+                            objArcArray(0).StartSketchPoint.Merge(objArcArray(3).StartSketchPoint)
                         Else
 
-                            objArcArray(0).EndSketchPoint.Merge(objArcArray(3).EndSketchPoint)
+                            objArcArray(0).StartSketchPoint.Merge(objArcArray(3).EndSketchPoint)
                         End If
                         If evolvent2CCW = True Then
-                            objArcArray(0).StartSketchPoint.Merge(objArcArray(ende2 - 1).EndSketchPoint)
+                            objArcArray(0).EndSketchPoint.Merge(objArcArray(ende2 - 1).EndSketchPoint)
                         Else
-                            objArcArray(0).StartSketchPoint.Merge(objArcArray(ende2 - 1).StartSketchPoint)
+                            objArcArray(0).EndSketchPoint.Merge(objArcArray(ende2 - 1).StartSketchPoint)
                         End If
                     Else
 
-                        objArcArray(0).StartSketchPoint.Merge(objSplineArray(2).EndSketchPoint)
-                        objArcArray(0).EndSketchPoint.Merge(objSplineArray(0).StartSketchPoint)
+                        objArcArray(0).EndSketchPoint.Merge(objSplineArray(2).EndSketchPoint)
+                        objArcArray(0).StartSketchPoint.Merge(objSplineArray(0).StartSketchPoint)
 
                     End If
                 Else
@@ -548,8 +548,8 @@ Partial Module INV
                             objLineArray(2).EndSketchPoint.Merge(objArcArray(ende2 - 1).StartSketchPoint)
                         End If
                     Else
-                        objLineArray(2).StartSketchPoint.Merge(objSplineArray(2).EndSketchPoint)
-                        objLineArray(2).EndSketchPoint.Merge(objSplineArray(0).StartSketchPoint)
+                        objLineArray(2).EndSketchPoint.Merge(objSplineArray(2).EndSketchPoint)
+                        objLineArray(2).StartSketchPoint.Merge(objSplineArray(0).StartSketchPoint)
                     End If
                 End If
             Else

@@ -304,4 +304,56 @@ Public Class PartTests
         Assert.Equal(boreCm / 2, bore.Radius, 6)                ' GearBody B 20 / 30 mm
         Assert.Equal(file.OuterXml, Reload(Stored(loft)))
     End Sub
+
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub HelixEndPathWithoutRunOutTurnsAsWithRunOut(tip As Boolean)
+        ' Axis case 1, direction +1: up to the tooth end (rows 0 to 10) both paths are the same helix.
+        Dim path = Function(w As Double)
+                       Dim a(,) As Double = Nothing, r = 2.0, pitch = 20.0, b = 1.0, dir = 1.0
+                       fraeserRadius = 0.5
+                       If tip Then SpiralberechnungEndeKopf(r, pitch, w, False, a, b, dir, {1, 0, 2}) Else SpiralberechnungEndeFuss(r, pitch, w, False, a, b, dir, {1, 0, 2})
+                       Return a
+                   End Function
+        Dim wide = path(0.5), flat = path(0)
+        For i = 0 To 10
+            For c = 0 To 2
+                Assert.Equal(wide(i, c), flat(i, c), 9)
+            Next
+        Next
+    End Sub
+
+    <Theory>
+    <InlineData("GearPair.xml", "GearPair", 0)>
+    <InlineData("PlanetaryGearTrain.xml", "PlanetaryGearTrain", 2)>
+    Public Sub SpurGearGapFlanksMeetTheClosingArcOrLineOnTheirOwnSide(sample As String, type As String, idx As Short)
+        Start()
+        Build(sample, type, idx, AddressOf swgear)
+        Dim cut As Object = Features(Of CircularPatternFeature)(Part)(0).ParentFeatures(1)
+        Dim gap As PlanarSketch = cut.Profile.Parent
+        ' No flank spline (nor root half) runs across the gap's centre line x = 0.
+        Assert.All(gap.SketchSplines.Cast(Of SketchSpline), Sub(sp) Assert.True(sp.StartSketchPoint.Geometry.X * sp.EndSketchPoint.Geometry.X >= 0))
+    End Sub
+
+    <Fact>
+    Public Sub BevelGearBlankLiesOnTheXYPlaneWhileAnotherSketchIsInEdit()
+        Start()
+        App.Documents.Add(DocumentTypeEnum.kPartDocumentObject)
+        Part.ComponentDefinition.Sketches.Add(Part.ComponentDefinition.WorkPlanes(1)).Edit()
+        bMessageGE = True
+        Build("BevelGearPair.xml", "BevelGearPair", 0, AddressOf swbevelgear)
+        Dim blank = Assert.Single(Features(Of RevolveFeature)(Part))
+        Assert.Same(Part.ComponentDefinition.WorkPlanes(3), blank.Profile.Parent.PlanarEntity)
+    End Sub
+
+    <Fact>
+    Public Sub SerratedHubGapStepsInByTheFlankPointAngle()
+        Start()
+        Build("HSJoint_typ1.xml", "HSJoint", 1, Sub() swprofil(1, 1))
+        Dim line3 = CType(Features(Of CircularPatternFeature)(Part)(0).ParentFeatures(1), ExtrudeFeature).Profile.Parent.SketchLines(4)
+        ' The step in from the flank's inner point turns by that point's angle off the Y axis.
+        Dim s = line3.StartSketchPoint.Geometry, e = line3.EndSketchPoint.Geometry
+        Assert.Equal(s.X * (1 - Math.Sin(Math.Atan(s.X / s.Y))), e.X, 9)
+    End Sub
 End Class
