@@ -81,7 +81,7 @@ Partial Module INV
         rundbogen1 = Nothing
         line = Nothing
 
-        ' Every COM error jumps to the release block and is not reported. The part built so far
+        ' Every COM error jumps to the release block, which shows it. The part built so far
         ' stays in Inventor.
         On Error GoTo Aufraeumen
 
@@ -135,15 +135,15 @@ Partial Module INV
             ' The suggested value is d1 - d2 rounded to whole units, e.g. d1 = 100, d2 = 40
             ' suggests 60.
             winkel = InputBox(winkeltext1, lang.getText("msg_question"), CStr(System.Math.Round(profil.d1 - profil.d2, 0)))
-            If winkel = "" Then Exit Sub
+            If winkel = "" Then GoTo Aufraeumen
             radius = Val(testdezimal(winkel))
             ' Asks again until the value is positive. Text that Val cannot read becomes 0 and also
-            ' asks again. An empty answer or Cancel leaves the method.
+            ' asks again. An empty answer or Cancel releases and leaves the method.
             While radius <= 0
                 MsgBox(lang.getText("msg_radius_is"))
                 winkeltext1 = lang.getText("msg_outerdiameter") & profil.d1 & lang.getText("msg_getdiameter")
                 winkel = InputBox(winkeltext1, lang.getText("msg_question"), CStr(System.Math.Round(profil.d1 - profil.d2, 0)))
-                If winkel = "" Then Exit Sub
+                If winkel = "" Then GoTo Aufraeumen
                 radius = Val(testdezimal(winkel))
             End While
             ' Entered value / 10 in API units, e.g. 8 gives a flange radius of 0.8.
@@ -424,9 +424,13 @@ Partial Module INV
 
         'Update the view.
         InvApp.ActiveView.Update()
-' Reached on success and after any error. Each COM reference is released once and cleared, so a
-' second pass cannot release it again.
+' Reached on success, on a cancelled prompt and after any error. Each COM reference is released
+' once and cleared, so a second pass cannot release it again.
 Aufraeumen:
+        If Err.Number <> 0 Then
+            MsgBox(Err.Description, MsgBoxStyle.OkOnly, msgboxHeadline)
+            Err.Clear()
+        End If
         If partDoc IsNot Nothing Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(partDoc)
             partDoc = Nothing
