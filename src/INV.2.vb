@@ -113,8 +113,9 @@ Partial Module INV
         partCompDef = partDoc.ComponentDefinition
         ObjectCollection = InvApp.TransientObjects.CreateObjectCollection
 
-        ' From major version 12 on, a sketch the user is currently editing is taken over instead
-        ' of creating a new one. The same choice repeats before every sketch below.
+        ' From major version 12 on, a sketch the user is currently editing is closed first. The
+        ' body still goes on work plane 3, since the teeth are patterned about the Z axis. The
+        ' same choice repeats before every sketch below.
         If InvApp.SoftwareVersion.Major > 11 Then
             If InvApp.ActiveEditObject Is Nothing Then
                 Sketch1 = partCompDef.Sketches.Add(partDoc.ComponentDefinition.WorkPlanes.Item(3), False)
@@ -123,6 +124,7 @@ Partial Module INV
             Else
                 Sketch1 = InvApp.ActiveEditObject
                 Sketch1.ExitEdit()
+                Sketch1 = partCompDef.Sketches.Add(partDoc.ComponentDefinition.WorkPlanes.Item(3), False)
             End If
         Else
             Sketch1 = partCompDef.Sketches.Add(partDoc.ComponentDefinition.WorkPlanes.Item(3), False)

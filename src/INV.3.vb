@@ -188,12 +188,13 @@ Partial Module INV
         swPart = swDocument.ComponentDefinition
 
         swCollection = InvApp.TransientObjects.CreateObjectCollection
-        ' On versions above 11, an active sketch edit is reused instead of adding a new sketch.
-        ' oSketch1 leaves edit mode before use.
+        ' On versions above 11, an active sketch edit is closed first. The core still goes on
+        ' work plane 3, since the teeth are patterned about the Z axis.
         If InvApp.SoftwareVersion.Major > 11 Then
             If TypeOf InvApp.ActiveEditObject Is Sketch Then
                 oSketch1 = CType(InvApp.ActiveEditObject, PlanarSketch)
                 oSketch1.ExitEdit()
+                oSketch1 = swPart.Sketches.Add(swDocument.ComponentDefinition.WorkPlanes(3))
             Else
                 ' WorkPlanes(3) is the XY origin plane. The core, the seat and, for the hub, the
                 ' gap sketch all lie on it, so the pattern axis WorkAxes(3), the Z axis, is normal

@@ -291,13 +291,14 @@ Partial Module INV
             If selobj Is Nothing Then
                 lk = True
                 If InvApp.SoftwareVersion.Major > 11 Then
-                    ' An open sketch becomes the blank sketch and is closed. Otherwise the blank
-                    ' goes on the third origin work plane.
+                    ' An open sketch is closed first. The blank goes on the third origin work
+                    ' plane, since the teeth are patterned about the Z axis.
                     If Not TypeOf InvApp.ActiveEditObject Is Sketch Then
                         Sketch_New_1 = PartCompDef.Sketches.Add(invpart.ComponentDefinition.WorkPlanes.Item(3), False)
                     Else
                         Sketch_New_1 = InvApp.ActiveEditObject
                         Sketch_New_1.ExitEdit()
+                        Sketch_New_1 = PartCompDef.Sketches.Add(invpart.ComponentDefinition.WorkPlanes.Item(3), False)
                     End If
                 Else
                     Sketch_New_1 = PartCompDef.Sketches.Add(invpart.ComponentDefinition.WorkPlanes.Item(3), False)

@@ -360,14 +360,20 @@ Public Class PartTests
         Assert.All(gap.SketchSplines.Cast(Of SketchSpline), Sub(sp) Assert.True(sp.StartSketchPoint.Geometry.X * sp.EndSketchPoint.Geometry.X >= 0))
     End Sub
 
-    <Fact>
-    Public Sub BevelGearBlankLiesOnTheXYPlaneWhileAnotherSketchIsInEdit()
+    <Theory>
+    <InlineData("BevelGearPair.xml", "BevelGearPair", 0)>
+    <InlineData("GearPair.xml", "GearPair", 0)>
+    <InlineData("HSJoint_typ1.xml", "HSJoint", 1)>
+    <InlineData("HSJoint_typ2.xml", "HSJoint", 2)>
+    Public Sub BlankLiesOnTheXYPlaneWhileAnotherSketchIsInEdit(sample As String, type As String, idx As Short)
         Start()
         App.Documents.Add(DocumentTypeEnum.kPartDocumentObject)
         Part.ComponentDefinition.Sketches.Add(Part.ComponentDefinition.WorkPlanes(1)).Edit()
         bMessageGE = True
-        Build("BevelGearPair.xml", "BevelGearPair", 0, AddressOf swbevelgear)
-        Dim blank = Assert.Single(Features(Of RevolveFeature)(Part))
+        Dim builders As New Dictionary(Of String, Action) From {{"BevelGearPair", AddressOf swbevelgear}, {"GearPair", AddressOf swgear},
+            {"HSJoint1", Sub() swprofil(1, 1)}, {"HSJoint2", Sub() swprofil2(2, 1)}}
+        Build(sample, type, idx, builders(If(type = "HSJoint", type & idx, type)))
+        Dim blank As Object = Part.ComponentDefinition.Features(1)
         Assert.Same(Part.ComponentDefinition.WorkPlanes(3), blank.Profile.Parent.PlanarEntity)
     End Sub
 
