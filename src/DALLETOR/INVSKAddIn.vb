@@ -82,7 +82,7 @@ Namespace DALLETOR
 
         ''' <summary>
         ''' Entry point Inventor calls on load. It reads settings and language, checks the Inventor
-        ''' major version, and creates every button definition. On the first load only, it also
+        ''' major version, and creates every button definition. At every load, it also
         ''' builds the tab and its four panels on the Part and Drawing ribbons.
         ''' </summary>
         Private Sub Activate(ByVal AddInSiteObject As Inventor.ApplicationAddInSite, ByVal FirstTime As Boolean) Implements Inventor.ApplicationAddInServer.Activate
