@@ -91,8 +91,8 @@ Namespace DALLETOR
             Dim oLargePict As Inventor.IPictureDisp = Nothing
             Dim oSmallPict As Inventor.IPictureDisp = Nothing
             Dim ic As New IconConverter
-            Dim oInvEnv2 As Inventor.Environment = Nothing
-            Dim oInvEnv As Inventor.Environment = Nothing
+            Dim oDrawingEnv As Inventor.Environment = Nothing
+            Dim oPartEnv As Inventor.Environment = Nothing
             Dim oRibbons As Inventor.Ribbon = Nothing
             Dim cmdBarExt(0) As String
 
@@ -180,11 +180,11 @@ Namespace DALLETOR
             oUIMgr = invApp.UserInterfaceManager
 
             ' Get the Part and Drawing environments
-            oInvEnv = oUIMgr.Environments.Item("PMxPartEnvironment")
+            oPartEnv = oUIMgr.Environments.Item("PMxPartEnvironment")
 
             ' These two environments receive the custom tab through AdditionalVisibleRibbonTabs at
             ' the end of the first-load block.
-            oInvEnv2 = oUIMgr.Environments.Item("DLxDrawingEnvironment")
+            oDrawingEnv = oUIMgr.Environments.Item("DLxDrawingEnvironment")
 
             ' Get the control definitions collection
             oCmdDefs = invApp.CommandManager.ControlDefinitions
@@ -677,8 +677,8 @@ Namespace DALLETOR
                 cmdBarExt(0) = "GALBEDOR_MenuPopupCmdBar"
                 ' This array of tab internal names makes the custom tab visible whenever the Part
                 ' or Drawing environment is active.
-                oInvEnv.AdditionalVisibleRibbonTabs = cmdBarExt
-                oInvEnv2.AdditionalVisibleRibbonTabs = cmdBarExt
+                oPartEnv.AdditionalVisibleRibbonTabs = cmdBarExt
+                oDrawingEnv.AdditionalVisibleRibbonTabs = cmdBarExt
             End If
 
             ' Release references.
