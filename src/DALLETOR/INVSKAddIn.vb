@@ -555,131 +555,129 @@ Namespace DALLETOR
             ' Create a RibbonTab with its RibbonPanels on the Part and Drawing ribbons
             ' Deactivate deletes the tab, so the ribbon layout is built at every load, not only
             ' when FirstTime is True.
-            If True Then
-                Dim i As Short
-                objCol = invApp.TransientObjects.CreateObjectCollection()
-                ' Pass 0 builds on the Part ribbon and pass 1 on the Drawing ribbon. Each pass
-                ' overwrites the tab and panel fields, so only the Drawing objects remain in them
-                ' afterwards.
-                For i = 0 To 1 Step 1
-                    If i = 0 Then
-                        oRibbons = oUIMgr.Ribbons("Part")
-                    Else
-                        oRibbons = oUIMgr.Ribbons("Drawing")
-                    End If
+            Dim i As Short
+            objCol = invApp.TransientObjects.CreateObjectCollection()
+            ' Pass 0 builds on the Part ribbon and pass 1 on the Drawing ribbon. Each pass
+            ' overwrites the tab and panel fields, so only the Drawing objects remain in them
+            ' afterwards.
+            For i = 0 To 1 Step 1
+                If i = 0 Then
+                    oRibbons = oUIMgr.Ribbons("Part")
+                Else
+                    oRibbons = oUIMgr.Ribbons("Drawing")
+                End If
 
-                    ' Add the custom tab.
-                    If misatroVersion Then
-                        ' The internal name GALBEDOR_MenuPopupCmdBar must match cmdBarExt(0) below
-                        ' and the name Deactivate searches for when deleting the tab.
-                        objRibbonTab = oRibbons.RibbonTabs.Add(lang.getText("title_MISATRO"), "GALBEDOR_MenuPopupCmdBar", CLSID, "", False, False)
+                ' Add the custom tab.
+                If misatroVersion Then
+                    ' The internal name GALBEDOR_MenuPopupCmdBar must match cmdBarExt(0) below
+                    ' and the name Deactivate searches for when deleting the tab.
+                    objRibbonTab = oRibbons.RibbonTabs.Add(lang.getText("title_MISATRO"), "GALBEDOR_MenuPopupCmdBar", CLSID, "", False, False)
 
-                    Else
-                        objRibbonTab = oRibbons.RibbonTabs.Add(lang.getText("title_SK"), "GALBEDOR_MenuPopupCmdBar", CLSID, "", False, False)
+                Else
+                    objRibbonTab = oRibbons.RibbonTabs.Add(lang.getText("title_SK"), "GALBEDOR_MenuPopupCmdBar", CLSID, "", False, False)
 
-                    End If
-                    ' eAssistant Ribbon Berechnung
-                    objRibbonPanel(0) = objRibbonTab.RibbonPanels.Add(lang.getText("mnu_Berechnung") _
-                                                               , "GALBEDOR_mnu_Berechnung", CLSID, "", False)
-                    ' For AddButton, False and True mean small icon and show text. Both panels use
-                    ' these settings throughout.
-                    objRibbonPanel(0).CommandControls.AddButton(oButtonDefinition1, False, True)
-                    objRibbonPanel(0).CommandControls.AddButton(oButtonDefinition2, False, True)
-                    ' The collection is cleared before each popup, so each popup receives only the
-                    ' definitions added since the last Clear. Forgetting a Clear would carry the
-                    ' previous group's buttons into the next popup.
-                    objCol.Clear()
-                    objCol.Add(oButtonDefinition3)
-                    objCol.Add(oButtonDefinition31)
-                    objCol.Add(oButtonDefinition43)
-                    objCol.Add(oButtonDefinition44)
-                    ' The first definition passed becomes the popup's header entry, and objCol
-                    ' supplies its members in the order they were added.
-                    objRibbonPanel(0).CommandControls.AddPopup(oButtonDefinition(1), objCol, False, True)
-                    objCol.Clear()
-                    objCol.Add(oButtonDefinition4)
-                    objCol.Add(oButtonDefinition5)
-                    objCol.Add(oButtonDefinition6)
-                    objCol.Add(oButtonDefinition7)
-                    objCol.Add(oButtonDefinition8)
-                    objCol.Add(oButtonDefinition35)
-                    objCol.Add(oButtonDefinition37)
-                    objRibbonPanel(0).CommandControls.AddPopup(oButtonDefinition(2), objCol, False, True)
-                    ' The bolt calculation stands alone between the connection popup and the
-                    ' spring popup instead of sitting in a group.
-                    objRibbonPanel(0).CommandControls.AddButton(oButtonDefinition49, False, True)
-                    objCol.Clear()
-                    objCol.Add(oButtonDefinition9)
-                    objCol.Add(oButtonDefinition10)
-                    objRibbonPanel(0).CommandControls.AddPopup(oButtonDefinition(3), objCol, False, True)
-                    objRibbonPanel(0).CommandControls.AddButton(oButtonDefinition34, False, True)
-                    objCol.Clear()
-                    objCol.Add(oButtonDefinition11)
-                    objCol.Add(oButtonDefinition12)
-                    objCol.Add(oButtonDefinition13)
-                    objCol.Add(oButtonDefinition38)
-                    objRibbonPanel(0).CommandControls.AddPopup(oButtonDefinition(4), objCol, False, True)
+                End If
+                ' eAssistant Ribbon Berechnung
+                objRibbonPanel(0) = objRibbonTab.RibbonPanels.Add(lang.getText("mnu_Berechnung") _
+                                                           , "GALBEDOR_mnu_Berechnung", CLSID, "", False)
+                ' For AddButton, False and True mean small icon and show text. Both panels use
+                ' these settings throughout.
+                objRibbonPanel(0).CommandControls.AddButton(oButtonDefinition1, False, True)
+                objRibbonPanel(0).CommandControls.AddButton(oButtonDefinition2, False, True)
+                ' The collection is cleared before each popup, so each popup receives only the
+                ' definitions added since the last Clear. Forgetting a Clear would carry the
+                ' previous group's buttons into the next popup.
+                objCol.Clear()
+                objCol.Add(oButtonDefinition3)
+                objCol.Add(oButtonDefinition31)
+                objCol.Add(oButtonDefinition43)
+                objCol.Add(oButtonDefinition44)
+                ' The first definition passed becomes the popup's header entry, and objCol
+                ' supplies its members in the order they were added.
+                objRibbonPanel(0).CommandControls.AddPopup(oButtonDefinition(1), objCol, False, True)
+                objCol.Clear()
+                objCol.Add(oButtonDefinition4)
+                objCol.Add(oButtonDefinition5)
+                objCol.Add(oButtonDefinition6)
+                objCol.Add(oButtonDefinition7)
+                objCol.Add(oButtonDefinition8)
+                objCol.Add(oButtonDefinition35)
+                objCol.Add(oButtonDefinition37)
+                objRibbonPanel(0).CommandControls.AddPopup(oButtonDefinition(2), objCol, False, True)
+                ' The bolt calculation stands alone between the connection popup and the
+                ' spring popup instead of sitting in a group.
+                objRibbonPanel(0).CommandControls.AddButton(oButtonDefinition49, False, True)
+                objCol.Clear()
+                objCol.Add(oButtonDefinition9)
+                objCol.Add(oButtonDefinition10)
+                objRibbonPanel(0).CommandControls.AddPopup(oButtonDefinition(3), objCol, False, True)
+                objRibbonPanel(0).CommandControls.AddButton(oButtonDefinition34, False, True)
+                objCol.Clear()
+                objCol.Add(oButtonDefinition11)
+                objCol.Add(oButtonDefinition12)
+                objCol.Add(oButtonDefinition13)
+                objCol.Add(oButtonDefinition38)
+                objRibbonPanel(0).CommandControls.AddPopup(oButtonDefinition(4), objCol, False, True)
 
-                    ' Second panel, for building new parts from saved results. The single shaft
-                    ' button is appended after the three popups.
-                    objRibbonPanel(1) = objRibbonTab.RibbonPanels.Add(lang.getText("Mnu_NewPart") _
-                                                               , "GALBEDOR_Mnu_NewPart", CLSID, "", False)
-                    objCol.Clear()
-                    objCol.Add(oButtonDefinition15)
-                    objCol.Add(oButtonDefinition16)
-                    objCol.Add(oButtonDefinition32)
-                    objRibbonPanel(1).CommandControls.AddPopup(oButtonDefinition(5), objCol, False, True)
-                    objCol.Clear()
-                    objCol.Add(oButtonDefinition45)
-                    objCol.Add(oButtonDefinition46)
-                    objRibbonPanel(1).CommandControls.AddPopup(oButtonDefinition(0), objCol, False, True)
-                    objCol.Clear()
-                    objCol.Add(oButtonDefinition39)
-                    objCol.Add(oButtonDefinition40)
-                    objCol.Add(oButtonDefinition21)
-                    objCol.Add(oButtonDefinition22)
-                    objCol.Add(oButtonDefinition23)
-                    objCol.Add(oButtonDefinition24)
-                    objRibbonPanel(1).CommandControls.AddPopup(oButtonDefinition(6), objCol, False, True)
-                    objRibbonPanel(1).CommandControls.AddButton(oButtonDefinition14, False, True)
+                ' Second panel, for building new parts from saved results. The single shaft
+                ' button is appended after the three popups.
+                objRibbonPanel(1) = objRibbonTab.RibbonPanels.Add(lang.getText("Mnu_NewPart") _
+                                                           , "GALBEDOR_Mnu_NewPart", CLSID, "", False)
+                objCol.Clear()
+                objCol.Add(oButtonDefinition15)
+                objCol.Add(oButtonDefinition16)
+                objCol.Add(oButtonDefinition32)
+                objRibbonPanel(1).CommandControls.AddPopup(oButtonDefinition(5), objCol, False, True)
+                objCol.Clear()
+                objCol.Add(oButtonDefinition45)
+                objCol.Add(oButtonDefinition46)
+                objRibbonPanel(1).CommandControls.AddPopup(oButtonDefinition(0), objCol, False, True)
+                objCol.Clear()
+                objCol.Add(oButtonDefinition39)
+                objCol.Add(oButtonDefinition40)
+                objCol.Add(oButtonDefinition21)
+                objCol.Add(oButtonDefinition22)
+                objCol.Add(oButtonDefinition23)
+                objCol.Add(oButtonDefinition24)
+                objRibbonPanel(1).CommandControls.AddPopup(oButtonDefinition(6), objCol, False, True)
+                objRibbonPanel(1).CommandControls.AddButton(oButtonDefinition14, False, True)
 
-                    ' Third panel. The production-data buttons sit directly on it in this order:
-                    ' three spur gear, two bevel gear, two Zahnwelle.
-                    objRibbonPanel(2) = objRibbonTab.RibbonPanels.Add(lang.getText("mnu_prodat") _
-                                                               , "GALBEDOR_Mnu_Herstelldaten", CLSID, "", False)
-                    objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition19, False, True)
-                    objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition20, False, True)
-                    objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition33, False, True)
-                    objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition47, False, True)
-                    objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition48, False, True)
-                    objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition41, False, True)
-                    objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition42, False, True)
+                ' Third panel. The production-data buttons sit directly on it in this order:
+                ' three spur gear, two bevel gear, two Zahnwelle.
+                objRibbonPanel(2) = objRibbonTab.RibbonPanels.Add(lang.getText("mnu_prodat") _
+                                                           , "GALBEDOR_Mnu_Herstelldaten", CLSID, "", False)
+                objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition19, False, True)
+                objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition20, False, True)
+                objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition33, False, True)
+                objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition47, False, True)
+                objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition48, False, True)
+                objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition41, False, True)
+                objRibbonPanel(2).CommandControls.AddButton(oButtonDefinition42, False, True)
 
-                    ' Fourth panel, combining settings and help. Its label joins two texts with a
-                    ' slash.
-                    objRibbonPanel(3) = objRibbonTab.RibbonPanels.Add(lang.getText("Mnu_Settings") & "/" & lang.getText("Mnu_Help") _
-                                                               , "GALBEDOR_Mnu_Help", CLSID, "", False)
-                    ' This must match the condition under which button 25 was defined. Adding a
-                    ' Nothing definition here would fail and be skipped silently.
-                    If misatroVersion = False Then
-                        objRibbonPanel(3).CommandControls.AddButton(oButtonDefinition25, False, True)
-                    End If
-                    objRibbonPanel(3).CommandControls.AddButton(oButtonDefinition36, False, True)
-                    objRibbonPanel(3).CommandControls.AddButton(oButtonDefinition28, False, True)
-                    objRibbonPanel(3).CommandControls.AddButton(oButtonDefinition29, False, True)
-                    ' The tab is shown and made the selected tab on its ribbon, once for Part and
-                    ' once for Drawing.
-                    objRibbonTab.Visible = True
-                    objRibbonTab.Active = True
-                Next
+                ' Fourth panel, combining settings and help. Its label joins two texts with a
+                ' slash.
+                objRibbonPanel(3) = objRibbonTab.RibbonPanels.Add(lang.getText("Mnu_Settings") & "/" & lang.getText("Mnu_Help") _
+                                                           , "GALBEDOR_Mnu_Help", CLSID, "", False)
+                ' This must match the condition under which button 25 was defined. Adding a
+                ' Nothing definition here would fail and be skipped silently.
+                If misatroVersion = False Then
+                    objRibbonPanel(3).CommandControls.AddButton(oButtonDefinition25, False, True)
+                End If
+                objRibbonPanel(3).CommandControls.AddButton(oButtonDefinition36, False, True)
+                objRibbonPanel(3).CommandControls.AddButton(oButtonDefinition28, False, True)
+                objRibbonPanel(3).CommandControls.AddButton(oButtonDefinition29, False, True)
+                ' The tab is shown and made the selected tab on its ribbon, once for Part and
+                ' once for Drawing.
+                objRibbonTab.Visible = True
+                objRibbonTab.Active = True
+            Next
 
-                ' Set the command bar(s) to display when these environments are active.
-                cmdBarExt(0) = "GALBEDOR_MenuPopupCmdBar"
-                ' This array of tab internal names makes the custom tab visible whenever the Part
-                ' or Drawing environment is active.
-                oPartEnv.AdditionalVisibleRibbonTabs = cmdBarExt
-                oDrawingEnv.AdditionalVisibleRibbonTabs = cmdBarExt
-            End If
+            ' Set the command bar(s) to display when these environments are active.
+            cmdBarExt(0) = "GALBEDOR_MenuPopupCmdBar"
+            ' This array of tab internal names makes the custom tab visible whenever the Part
+            ' or Drawing environment is active.
+            oPartEnv.AdditionalVisibleRibbonTabs = cmdBarExt
+            oDrawingEnv.AdditionalVisibleRibbonTabs = cmdBarExt
 
             ' Release references.
             If Not oUIMgr Is Nothing Then
@@ -702,7 +700,6 @@ Namespace DALLETOR
             End If
 
             If Not oCmdDefs Is Nothing Then
-                Dim i As Short
                 ' Inventor collections are indexed from 1, so the loop runs from 1 to Count.
                 For i = 1 To oCmdDefs.Count
                     System.Runtime.InteropServices.Marshal.ReleaseComObject(oCmdDefs.Item(i))
