@@ -15,8 +15,9 @@ Partial Module INV
         Dim arrayLength As Integer
         Dim inkrement As Double
         Dim zaehler As Double
-        Dim deviceX As Double
-        Dim deviceZ As Double
+        Dim sKorrektur As Double
+        Dim umdrehungen As Double
+        Dim breiteKorrektur As Double
         Dim memory1 As Double
         Dim memory2 As Double
         Dim x As Double
@@ -39,14 +40,14 @@ Partial Module INV
             '//////////////////////////////////////////////////////////
             'Calculation correction
             '//////////////////////////////////////////////////////////
-            deviceZ = ((breite + ZahnBreite) / helPitch)
+            umdrehungen = ((breite + ZahnBreite) / helPitch)
             zaehler = 0
-            inkrement = 2 * deviceZ
-            ' deviceX always reduces to helPitch / 2, so zaehler * PI = 2 * PI * z / helPitch, one
+            inkrement = 2 * umdrehungen
+            ' sKorrektur always reduces to helPitch / 2, so zaehler * PI = 2 * PI * z / helPitch, one
             ' full turn per pitch. With helPitch 20 and z = 5: zaehler = 0.5, which is 90 degrees.
-            ' helPitch and the total length must both be nonzero, or deviceX is not a finite
+            ' helPitch and the total length must both be nonzero, or sKorrektur is not a finite
             ' number.
-            deviceX = (breite + ZahnBreite) / inkrement
+            sKorrektur = (breite + ZahnBreite) / inkrement
 
             '//////////////////////////////////////////////////////////
             'Array declaration
@@ -69,53 +70,53 @@ Partial Module INV
             If stufe = True Then
                 'Tool path in left section 
                 For p = 0 To Zahnbreiteint - 1
-                    zaehler = 1 / deviceX * p / 10
-                    pfadArray(p, richtungsArray(0)) = deviceX * zaehler * richtung
+                    zaehler = 1 / sKorrektur * p / 10
+                    pfadArray(p, richtungsArray(0)) = sKorrektur * zaehler * richtung
                     pfadArray(p, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI) * -1
                     pfadArray(p, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
                 Next
-                zaehler = 1 / deviceX * ZahnBreite
-                pfadArray(Zahnbreiteint, richtungsArray(0)) = deviceX * zaehler * richtung
+                zaehler = 1 / sKorrektur * ZahnBreite
+                pfadArray(Zahnbreiteint, richtungsArray(0)) = sKorrektur * zaehler * richtung
                 pfadArray(Zahnbreiteint, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI) * -1
                 pfadArray(Zahnbreiteint, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
                 'Tool path in middle section
                 For p = Zahnbreiteint + 1 To arrayLength - 2
-                    zaehler = 1 / deviceX * p / 10
-                    pfadArray(p, richtungsArray(0)) = deviceX * zaehler * richtung
+                    zaehler = 1 / sKorrektur * p / 10
+                    pfadArray(p, richtungsArray(0)) = sKorrektur * zaehler * richtung
                     pfadArray(p, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI) * -1
                     pfadArray(p, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
                 Next
 
                 'Tool path in last section
-                zaehler = 1 / deviceX * (ZahnBreite + breite)
+                zaehler = 1 / sKorrektur * (ZahnBreite + breite)
                 ' The last row is set to the exact total length. Because of the rounding, its gap
                 ' to the previous row can differ from 0.1.
-                pfadArray(arrayLength - 1, richtungsArray(0)) = deviceX * zaehler * richtung
+                pfadArray(arrayLength - 1, richtungsArray(0)) = sKorrektur * zaehler * richtung
                 pfadArray(arrayLength - 1, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI) * -1
                 pfadArray(arrayLength - 1, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
             Else
                 'Tool path in left section 
                 For p = 0 To Zahnbreiteint - 1
-                    zaehler = 1 / deviceX * p / 10
-                    pfadArray(p, richtungsArray(0)) = deviceX * zaehler * richtung
+                    zaehler = 1 / sKorrektur * p / 10
+                    pfadArray(p, richtungsArray(0)) = sKorrektur * zaehler * richtung
                     pfadArray(p, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI)
                     pfadArray(p, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
                 Next
-                zaehler = 1 / deviceX * ZahnBreite
-                pfadArray(Zahnbreiteint, richtungsArray(0)) = deviceX * zaehler * richtung
+                zaehler = 1 / sKorrektur * ZahnBreite
+                pfadArray(Zahnbreiteint, richtungsArray(0)) = sKorrektur * zaehler * richtung
                 pfadArray(Zahnbreiteint, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI)
                 pfadArray(Zahnbreiteint, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
                 'Tool path in middle section
                 For p = Zahnbreiteint + 1 To arrayLength - 2
-                    zaehler = 1 / deviceX * p / 10
-                    pfadArray(p, richtungsArray(0)) = deviceX * zaehler * richtung
+                    zaehler = 1 / sKorrektur * p / 10
+                    pfadArray(p, richtungsArray(0)) = sKorrektur * zaehler * richtung
                     pfadArray(p, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI)
                     pfadArray(p, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
                 Next
 
                 'Tool path in last section
-                zaehler = 1 / deviceX * (ZahnBreite + breite)
-                pfadArray(arrayLength - 1, richtungsArray(0)) = deviceX * zaehler * richtung
+                zaehler = 1 / sKorrektur * (ZahnBreite + breite)
+                pfadArray(arrayLength - 1, richtungsArray(0)) = sKorrektur * zaehler * richtung
                 pfadArray(arrayLength - 1, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI)
                 pfadArray(arrayLength - 1, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
 
@@ -156,43 +157,43 @@ Partial Module INV
                 ' there are 22 rows and the last x is 1.1. Without the clamp, the square root of a
                 ' negative number gives NaN.
                 If x > breite Then x = breite
-                deviceZ = Math.Sqrt((breite) * (breite) - (x) * (x))
-                deviceZ = breite - deviceZ
+                breiteKorrektur = Math.Sqrt((breite) * (breite) - (x) * (x))
+                breiteKorrektur = breite - breiteKorrektur
                 'Left z change according to feed angle
                 If richtungsArray(0) = 0 Then
                     If stufe = True Then
 
-                        pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (deviceZ * Math.Cos(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
-                        pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) - (deviceZ * Math.Sin(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
+                        pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (breiteKorrektur * Math.Cos(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
+                        pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) - (breiteKorrektur * Math.Sin(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
                     Else
-                        pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (deviceZ * Math.Cos((360 / (helPitch * 10) * p) * Math.PI / 180))
-                        pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) - (deviceZ * Math.Sin((360 / (helPitch * 10) * p) * Math.PI / 180))
+                        pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (breiteKorrektur * Math.Cos((360 / (helPitch * 10) * p) * Math.PI / 180))
+                        pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) - (breiteKorrektur * Math.Sin((360 / (helPitch * 10) * p) * Math.PI / 180))
                     End If
                 ElseIf richtungsArray(0) = 1 Then
                     If schraegungsrichtung = True Then
                         If stufe = True Then
-                            pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) - (deviceZ * Math.Cos(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
-                            pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) + (deviceZ * Math.Sin(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
+                            pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) - (breiteKorrektur * Math.Cos(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
+                            pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) + (breiteKorrektur * Math.Sin(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
                         Else
-                            pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (deviceZ * Math.Cos((360 / (helPitch * 10) * p) * Math.PI / 180))
-                            pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) - (deviceZ * Math.Sin((360 / (helPitch * 10) * p) * Math.PI / 180))
+                            pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (breiteKorrektur * Math.Cos((360 / (helPitch * 10) * p) * Math.PI / 180))
+                            pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) - (breiteKorrektur * Math.Sin((360 / (helPitch * 10) * p) * Math.PI / 180))
                         End If
                     Else
                         If stufe = True Then
-                            pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (deviceZ * Math.Cos(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
-                            pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) - (deviceZ * Math.Sin(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
+                            pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (breiteKorrektur * Math.Cos(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
+                            pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) - (breiteKorrektur * Math.Sin(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
                         Else
-                            pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) - (deviceZ * Math.Cos((360 / (helPitch * 10) * p) * Math.PI / 180))
-                            pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) + (deviceZ * Math.Sin((360 / (helPitch * 10) * p) * Math.PI / 180))
+                            pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) - (breiteKorrektur * Math.Cos((360 / (helPitch * 10) * p) * Math.PI / 180))
+                            pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) + (breiteKorrektur * Math.Sin((360 / (helPitch * 10) * p) * Math.PI / 180))
                         End If
                     End If
                 ElseIf richtungsArray(0) = 2 Then
                     If stufe = True Then
-                        pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (deviceZ * Math.Sin(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
-                        pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) + (deviceZ * Math.Cos(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
+                        pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (breiteKorrektur * Math.Sin(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
+                        pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) + (breiteKorrektur * Math.Cos(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
                     Else
-                        pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (deviceZ * Math.Sin((360 / (helPitch * 10) * p) * Math.PI / 180))
-                        pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) + (deviceZ * Math.Cos((360 / (helPitch * 10) * p) * Math.PI / 180))
+                        pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (breiteKorrektur * Math.Sin((360 / (helPitch * 10) * p) * Math.PI / 180))
+                        pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) + (breiteKorrektur * Math.Cos((360 / (helPitch * 10) * p) * Math.PI / 180))
                     End If
                 End If
             Next
@@ -201,10 +202,10 @@ Partial Module INV
             '//////////////////////////////////////////////////////////
             'Calculation of correction
             '//////////////////////////////////////////////////////////
-            deviceZ = (ZahnBreite / helPitch)
+            umdrehungen = (ZahnBreite / helPitch)
             zaehler = 0
-            inkrement = 2 * deviceZ
-            deviceX = ZahnBreite / inkrement
+            inkrement = 2 * umdrehungen
+            sKorrektur = ZahnBreite / inkrement
 
             '//////////////////////////////////////////////////////////
             'Array declaration
@@ -220,25 +221,25 @@ Partial Module INV
             If stufe = True Then
                 'Tool path in left section 
                 For p = 0 To arrayLength - 2
-                    zaehler = 1 / deviceX * p / 10
-                    pfadArray(p, richtungsArray(0)) = deviceX * zaehler * richtung
+                    zaehler = 1 / sKorrektur * p / 10
+                    pfadArray(p, richtungsArray(0)) = sKorrektur * zaehler * richtung
                     pfadArray(p, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI) * -1
                     pfadArray(p, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
                 Next
-                zaehler = 1 / deviceX * ZahnBreite
-                pfadArray(arrayLength - 1, richtungsArray(0)) = deviceX * zaehler * richtung
+                zaehler = 1 / sKorrektur * ZahnBreite
+                pfadArray(arrayLength - 1, richtungsArray(0)) = sKorrektur * zaehler * richtung
                 pfadArray(arrayLength - 1, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI) * -1
                 pfadArray(arrayLength - 1, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
             Else
                 'Tool path in left section 
                 For p = 0 To arrayLength - 2
-                    zaehler = 1 / deviceX * p / 10
-                    pfadArray(p, richtungsArray(0)) = deviceX * zaehler * richtung
+                    zaehler = 1 / sKorrektur * p / 10
+                    pfadArray(p, richtungsArray(0)) = sKorrektur * zaehler * richtung
                     pfadArray(p, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI)
                     pfadArray(p, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
                 Next
-                zaehler = 1 / deviceX * ZahnBreite
-                pfadArray(arrayLength - 1, richtungsArray(0)) = deviceX * zaehler * richtung
+                zaehler = 1 / sKorrektur * ZahnBreite
+                pfadArray(arrayLength - 1, richtungsArray(0)) = sKorrektur * zaehler * richtung
                 pfadArray(arrayLength - 1, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI)
                 pfadArray(arrayLength - 1, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
 
