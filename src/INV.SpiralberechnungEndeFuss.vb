@@ -11,7 +11,7 @@ Partial Module INV
         '//////////////////////////////////////////////////////////
         'Declaration/initialization
         '//////////////////////////////////////////////////////////
-        Dim stufe As Boolean
+        Dim leftright As Boolean
         Dim arrayLength As Integer
         Dim inkrement As Double
         Dim zaehler As Double
@@ -21,16 +21,16 @@ Partial Module INV
         Dim memory1 As Double
         Dim memory2 As Double
         Dim x As Double
-        ' stufe is true when exactly one of "richtung = 1" and schraegungsrichtung holds. Any
+        ' leftright is true when exactly one of "richtung = 1" and schraegungsrichtung holds. Any
         ' richtung other than 1 counts as the reverse direction.
         If (richtung = 1) Then
             If (schraegungsrichtung = True) Then
-                stufe = False
+                leftright = False
             Else
-                stufe = True
+                leftright = True
             End If
         Else
-            stufe = schraegungsrichtung
+            leftright = schraegungsrichtung
         End If
 
         '//////////////////////////////////////////////////////////
@@ -65,9 +65,9 @@ Partial Module INV
             'Array population
             '//////////////////////////////////////////////////////////
             Zahnbreiteint = Math.Floor(ZahnBreite * 10)
-            ' When stufe is true the sine is negated, which reverses the sense of rotation of the
+            ' When leftright is true the sine is negated, which reverses the sense of rotation of the
             ' spiral.
-            If stufe = True Then
+            If leftright = True Then
                 'Tool path in left section 
                 For p = 0 To Zahnbreiteint - 1
                     zaehler = 1 / sKorrektur * p / 10
@@ -161,7 +161,7 @@ Partial Module INV
                 breiteKorrektur = breite - breiteKorrektur
                 'Left z change according to feed angle
                 If richtungsArray(0) = 0 Then
-                    If stufe = True Then
+                    If leftright = True Then
 
                         pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (breiteKorrektur * Math.Cos(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
                         pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) - (breiteKorrektur * Math.Sin(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
@@ -171,7 +171,7 @@ Partial Module INV
                     End If
                 ElseIf richtungsArray(0) = 1 Then
                     If schraegungsrichtung = True Then
-                        If stufe = True Then
+                        If leftright = True Then
                             pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) - (breiteKorrektur * Math.Cos(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
                             pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) + (breiteKorrektur * Math.Sin(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
                         Else
@@ -179,7 +179,7 @@ Partial Module INV
                             pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) - (breiteKorrektur * Math.Sin((360 / (helPitch * 10) * p) * Math.PI / 180))
                         End If
                     Else
-                        If stufe = True Then
+                        If leftright = True Then
                             pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (breiteKorrektur * Math.Cos(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
                             pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) - (breiteKorrektur * Math.Sin(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
                         Else
@@ -188,7 +188,7 @@ Partial Module INV
                         End If
                     End If
                 ElseIf richtungsArray(0) = 2 Then
-                    If stufe = True Then
+                    If leftright = True Then
                         pfadArray(p, richtungsArray(1)) = pfadArray(p, richtungsArray(1)) + (breiteKorrektur * Math.Sin(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
                         pfadArray(p, richtungsArray(2)) = pfadArray(p, richtungsArray(2)) + (breiteKorrektur * Math.Cos(-1 * (360 / (helPitch * 10) * p) * Math.PI / 180))
                     Else
@@ -218,7 +218,7 @@ Partial Module INV
             'Array population
             '//////////////////////////////////////////////////////////
 
-            If stufe = True Then
+            If leftright = True Then
                 'Tool path in left section 
                 For p = 0 To arrayLength - 2
                     zaehler = 1 / sKorrektur * p / 10
