@@ -10,7 +10,7 @@ Module INV
 		' below 32767.
 		Dim datenZaehler As Short
 		Dim zustellung As Double
-		Dim negRadius As Boolean
+		Dim hubab As Boolean
 		Dim i As Double
 		Dim schritte As Double
 		Dim anz As Double
@@ -20,12 +20,12 @@ Module INV
 		Dim laufZ As Double
 		Dim versatz As Double
 		
-		' negRadius decides the sign of the sine term and so the winding sense of the helix. It
+		' hubab decides the sign of the sine term and so the winding sense of the helix. It
 		' equals schraegungsrichtung for richtung = 1 and is inverted for any other richtung.
 		If richtung = 1 Then
-			negRadius = schraegungsrichtung
+			hubab = schraegungsrichtung
 		Else
-			negRadius = Not schraegungsrichtung
+			hubab = Not schraegungsrichtung
 		End If
 		
 		If breite > 0 Then
@@ -50,7 +50,7 @@ Module INV
 				' the run-out and index 20 its exact end.
 				auslaufPunkte = CInt(Math.Floor(auslauf * 10))
 				
-				If negRadius = True Then
+				If hubab = True Then
 					For datenZaehler = 0 To auslaufPunkte - 1 Step 1
 						i = (1 / delta * datenZaehler) / 10
 						' The axial coordinate is n / 10 * richtung, so richtung = -1 builds the
@@ -155,7 +155,7 @@ Module INV
 					laufZ = Math.Sqrt(breite * breite - (laufY * laufY))
 					laufZ = breite - laufZ
 					If richtungsArray(0) = 0 Then 'x
-						If negRadius = True Then 'gleichlaeufig
+						If hubab = True Then 'gleichlaeufig
 							If schraegungsrichtung = True Then
 								pfadArray(datenZaehler, richtungsArray(0)) = pfadArray(datenZaehler, richtungsArray(0)) - versatz
 							Else
@@ -180,7 +180,7 @@ Module INV
 						End If
 					ElseIf richtungsArray(0) = 1 Then    'y
 						If schraegungsrichtung = True Then
-							If negRadius = True Then 'gleichlaeufig
+							If hubab = True Then 'gleichlaeufig
 								pfadArray(datenZaehler, richtungsArray(0)) = pfadArray(datenZaehler, richtungsArray(0)) - versatz
 								versatz = versatz + zustellung
 								pfadArray(datenZaehler, richtungsArray(1)) = pfadArray(datenZaehler, richtungsArray(1)) - laufZ * Math.Cos(((360 / (helPitch * 10)) * datenZaehler) * Math.PI / 180)
@@ -192,7 +192,7 @@ Module INV
 								pfadArray(datenZaehler, richtungsArray(2)) = pfadArray(datenZaehler, richtungsArray(2)) - laufZ * Math.Sin((-1 * ((360 / (helPitch * 10)) * datenZaehler)) * Math.PI / 180)
 							End If
 						Else
-							If negRadius = True Then
+							If hubab = True Then
 								pfadArray(datenZaehler, richtungsArray(0)) = pfadArray(datenZaehler, richtungsArray(0)) + versatz
 								versatz = versatz + zustellung
 								pfadArray(datenZaehler, richtungsArray(1)) = pfadArray(datenZaehler, richtungsArray(1)) + laufZ * Math.Cos(((360 / (helPitch * 10)) * datenZaehler) * Math.PI / 180)
@@ -205,7 +205,7 @@ Module INV
 							End If
 						End If
 					ElseIf richtungsArray(0) = 2 Then
-						If negRadius = True Then 'gleichlaeufig
+						If hubab = True Then 'gleichlaeufig
 							If schraegungsrichtung = True Then
 								pfadArray(datenZaehler, richtungsArray(0)) = pfadArray(datenZaehler, richtungsArray(0)) - versatz
 							Else
@@ -239,7 +239,7 @@ Module INV
 				pfadLaenge = Math.Floor(fraeserRadius * 10) + 1
 				ReDim pfadArray(pfadLaenge - 1, 2)
 				
-				If negRadius = True Then
+				If hubab = True Then
 					For datenZaehler = 0 To pfadLaenge - 2 Step 1
 						i = (1 / delta * datenZaehler) / 10
 						pfadArray(datenZaehler, richtungsArray(0)) = delta * i * richtung
@@ -302,7 +302,7 @@ Module INV
 					laufZ = Math.Sqrt(breite * breite - (laufY * laufY))
 					laufZ = breite - laufZ
 					If richtungsArray(0) = 0 Then 'x
-						If negRadius = True Then 'gleichlaeufig
+						If hubab = True Then 'gleichlaeufig
 							If schraegungsrichtung = True Then
 								pfadArray(datenZaehler, richtungsArray(0)) = pfadArray(datenZaehler, richtungsArray(0)) - versatz
 							Else
@@ -323,7 +323,7 @@ Module INV
 						End If
 					ElseIf richtungsArray(0) = 1 Then    'y
 						If schraegungsrichtung = True Then
-							If negRadius = True Then 'gleichlaeufig
+							If hubab = True Then 'gleichlaeufig
 								pfadArray(datenZaehler, richtungsArray(0)) = pfadArray(datenZaehler, richtungsArray(0)) - versatz
 								versatz = versatz + zustellung
 								pfadArray(datenZaehler, richtungsArray(1)) = pfadArray(datenZaehler, richtungsArray(1)) - laufZ * Math.Cos(((360 / (helPitch * 10)) * datenZaehler) * Math.PI / 180)
@@ -335,7 +335,7 @@ Module INV
 								pfadArray(datenZaehler, richtungsArray(2)) = pfadArray(datenZaehler, richtungsArray(2)) - laufZ * Math.Sin((-1 * ((360 / (helPitch * 10)) * datenZaehler)) * Math.PI / 180)
 							End If
 						Else
-							If negRadius = True Then
+							If hubab = True Then
 								pfadArray(datenZaehler, richtungsArray(0)) = pfadArray(datenZaehler, richtungsArray(0)) + versatz
 								versatz = versatz + zustellung
 								pfadArray(datenZaehler, richtungsArray(1)) = pfadArray(datenZaehler, richtungsArray(1)) + laufZ * Math.Cos(((360 / (helPitch * 10)) * datenZaehler) * Math.PI / 180)
@@ -348,7 +348,7 @@ Module INV
 							End If
 						End If
 					ElseIf richtungsArray(0) = 2 Then
-						If negRadius = True Then 'gleichlaeufig
+						If hubab = True Then 'gleichlaeufig
 							If schraegungsrichtung = True Then
 								pfadArray(datenZaehler, richtungsArray(0)) = pfadArray(datenZaehler, richtungsArray(0)) - versatz
 							Else
@@ -381,7 +381,7 @@ Module INV
 			pfadLaenge = Math.Floor(auslauf * 10) + 1
 			ReDim pfadArray(pfadLaenge - 1, 2)
 			
-			If negRadius = True Then
+			If hubab = True Then
 				For datenZaehler = 0 To pfadLaenge - 2 Step 1
 					i = (1 / delta * datenZaehler) / 10
 					pfadArray(datenZaehler, richtungsArray(0)) = delta * i * richtung
