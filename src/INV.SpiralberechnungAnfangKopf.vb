@@ -13,7 +13,7 @@ Module INV
 		Dim hubab As Boolean
 		Dim i As Double
 		Dim schritte As Double
-		Dim anz As Double
+		Dim extTeilung As Double
 		Dim sprung As Double
 		Dim laufY As Double
 		Dim delta As Double
@@ -127,9 +127,9 @@ Module INV
 					Next 
 				End If
 				
-				' breite is positive here, so anz is finite. fraeserRadius must be positive, or
+				' breite is positive here, so extTeilung is finite. fraeserRadius must be positive, or
 				' laufY becomes infinite or NaN.
-				anz = fraeserRadius / breite
+				extTeilung = fraeserRadius / breite
 				restPunkte = pfadLaenge - auslaufPunkte
 				' The factors 10 cancel, so zustellung = (fraeserRadius - breite) / restPunkte.
 				' versatz is applied before it grows, so infeed point k is shifted by k *
@@ -146,7 +146,7 @@ Module INV
 					' fraeserRadius 5, breite 2, 3.0 into the infeed gives laufY 1.2 and laufZ 2 -
 					' 1.6 = 0.4.
 					laufY = (datenZaehler - auslaufPunkte) / 10
-					laufY = laufY / anz
+					laufY = laufY / extTeilung
 					' The clamp keeps the square root argument non-negative when grid rounding
 					' pushes laufY past breite.
 					If laufY > breite Then
@@ -286,7 +286,7 @@ Module INV
 					Next 
 				End If
 				
-				anz = fraeserRadius / breite
+				extTeilung = fraeserRadius / breite
 				' auslaufPunkte is not set in this branch and stays 0, so restPunkte equals
 				' pfadLaenge.
 				restPunkte = pfadLaenge - auslaufPunkte
@@ -295,7 +295,7 @@ Module INV
 				versatz = 0
 				For datenZaehler = 0 To pfadLaenge - 1 Step 1
 					laufY = datenZaehler / 10
-					laufY = laufY / anz
+					laufY = laufY / extTeilung
 					If laufY > breite Then
 						laufY = breite
 					End If
