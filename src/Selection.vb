@@ -41,7 +41,7 @@ Friend Class Selection
     End Function
 
 
-    Private Sub oSelectEvents_onMouseClick(ByVal Button As Inventor.MouseButtonEnum, ByVal ShiftKeys As Inventor.ShiftStateEnum, ByVal ModelPosition As Inventor.Point, ByVal ViewPosition As Inventor.Point2d, ByVal View As Inventor.View) Handles oMouseEvents.OnMouseClick
+    Private Sub oMouseEvents_OnMouseClick(ByVal Button As Inventor.MouseButtonEnum, ByVal ShiftKeys As Inventor.ShiftStateEnum, ByVal ModelPosition As Inventor.Point, ByVal ViewPosition As Inventor.Point2d, ByVal View As Inventor.View) Handles oMouseEvents.OnMouseClick
         opoint = ModelPosition
         klickpoint = True
     End Sub
