@@ -26,9 +26,9 @@ Friend Class frmOptions
 	End Sub
 
 	Private Sub OKButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OKButton.Click
-		Dim vorherig As Boolean
-		vorherig = SetOptions(tfAccuracy.Text, tfToothCount.Text, cbPunkteVerbinden.SelectedIndex, cbUseToothCount.Checked)
-		If Not vorherig Then
+		Dim optionsSaved As Boolean
+		optionsSaved = SetOptions(tfAccuracy.Text, tfToothCount.Text, cbPunkteVerbinden.SelectedIndex, cbUseToothCount.Checked)
+		If Not optionsSaved Then
 			MsgBox(lang.getText("err_options"), , msgboxHeadline)
 		End If
 		' The dialog closes even when SetOptions rejects the entries, after showing the error.
@@ -42,13 +42,13 @@ Friend Class frmOptions
 	End Sub
 
 	Private Sub tfAccuracy_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tfAccuracy.LostFocus
-		Dim formOk As Boolean
+		Dim notNumeric As Boolean
 		Dim helpAccuracy As String
-		' formOk is True when the text is not numeric; such text, or a value of zero or less,
+		' Text that is not numeric, or a value of zero or less,
 		' restores the stored accuracy.
-		formOk = Not IsNumeric(tfAccuracy.Text)
+		notNumeric = Not IsNumeric(tfAccuracy.Text)
 		helpAccuracy = testdezimal(tfAccuracy.Text)
-		If formOk Or Val(helpAccuracy) <= 0 Then
+		If notNumeric Or Val(helpAccuracy) <= 0 Then
 			tfAccuracy.Text = accuracy
 		End If
 	End Sub
@@ -60,11 +60,11 @@ Friend Class frmOptions
 
 	Private Sub tfToothCount_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tfToothCount.LostFocus
 		Dim zaehne As Integer
-		Dim formOk As Boolean
+		Dim notNumeric As Boolean
 		Dim helpToothCount As String
-		formOk = Not IsNumeric(tfToothCount.Text)
+		notNumeric = Not IsNumeric(tfToothCount.Text)
 		helpToothCount = testdezimal(tfToothCount.Text)
-		If formOk Or Val(helpToothCount) <= 0 Then
+		If notNumeric Or Val(helpToothCount) <= 0 Then
 			tfToothCount.Text = toothCount
 		Else
 			' Assigning the Double to an Integer rounds it, so "12.6" becomes 13.
