@@ -106,12 +106,12 @@ Friend Class ClBevelgear
         Dim nodeList_ProtuberanzgeradeRight(ANZAHLPROFILE - 1) As XmlNodeList
         Dim nodeList_Patch(ANZAHLPROFILE - 1) As XmlNodeList
         Dim nodeList_TipPatch(ANZAHLPROFILE - 1) As XmlNodeList
-        Dim sideLeftElement As XmlElement
+        Dim adendumReductionElement As XmlElement
 
         'Xml Element Nodes and Elements
         Dim objNode As XmlNode
         Dim objXMLReferenceData As XmlDocument
-        Dim i, j, k, l, m, n, gearIndex, introduction, result, machineData, toothShape, cADDATA As Integer
+        Dim i, k, l, m, n, gearIndex, caddataIndex As Integer
 
         ' Every read below sits in this Try. A missing required element or attribute throws, and
         ' SetData then returns False, keeping the fields already set. gearnr 0 selects the Ritzel.
@@ -224,11 +224,11 @@ Friend Class ClBevelgear
                                         End If
 
                                         If .Item(m).Name = "AdendumReduction" Then
-                                            sideLeftElement = .Item(m)
+                                            adendumReductionElement = .Item(m)
                                             ' kopfkürzung is only set when an AdendumReduction
                                             ' element is present. Without one it keeps its
                                             ' previous value.
-                                            If sideLeftElement.HasAttribute("bk") Then
+                                            If adendumReductionElement.HasAttribute("bk") Then
                                                 kopfkürzung = True
                                                 bk = getAttrValuedbl(.Item(m), "bk") ' Kopfkürzungsbetrag als Absolutwert
                                                 d_aik = getAttrValuedbl(.Item(m), "d_aik") ' zahnabstand
@@ -297,14 +297,14 @@ Friend Class ClBevelgear
 
             ' A document without ToothShape elements is rejected.
             If Not nodeList(0) Is Nothing Then
-                For objNode_Index As Integer = 0 To nodeList.Count - 1
+                For toothShapeIndex As Integer = 0 To nodeList.Count - 1
                     ' The "nr" string is compared with gearnr as a number under Option Strict Off.
                     ' Of several matching ToothShape elements with children, the last one is used.
-                    If nodeList(objNode_Index).ParentNode.Attributes.GetNamedItem("nr").Value = gearnr And nodeList(objNode_Index).HasChildNodes Then
+                    If nodeList(toothShapeIndex).ParentNode.Attributes.GetNamedItem("nr").Value = gearnr And nodeList(toothShapeIndex).HasChildNodes Then
 
-                        objNode = nodeList(objNode_Index)
+                        objNode = nodeList(toothShapeIndex)
                     End If
-                Next objNode_Index
+                Next toothShapeIndex
             Else
                 Return False
             End If
@@ -326,13 +326,13 @@ Friend Class ClBevelgear
                             objXMLReferenceData.Load(.Item(m).InnerText)
                             nodeList = objXMLReferenceData.GetElementsByTagName("CADDATA")
                             If Not nodeList(0) Is Nothing Then
-                                For cADDATA = 0 To nodeList.Count - 1
-                                    With nodeList(cADDATA).ChildNodes
+                                For caddataIndex = 0 To nodeList.Count - 1
+                                    With nodeList(caddataIndex).ChildNodes
                                         ' CADDATA must sit under an element with a "side"
                                         ' attribute, and values other than "left" and "right" are
                                         ' skipped. A later CADDATA for the same side replaces the
                                         ' earlier lists.
-                                        If nodeList(cADDATA).ParentNode.Attributes.GetNamedItem("side").Value = "left" Then
+                                        If nodeList(caddataIndex).ParentNode.Attributes.GetNamedItem("side").Value = "left" Then
                                             For n = 0 To .Count - 1
                                                 Select Case .Item(n).Name
                                                     Case "Kopfabrundung"
@@ -345,7 +345,7 @@ Friend Class ClBevelgear
                                                         nodeList_HauptschneideLeft(m) = .Item(n).ChildNodes
                                                 End Select
                                             Next n
-                                        ElseIf nodeList(cADDATA).ParentNode.Attributes.GetNamedItem("side").Value = "right" Then
+                                        ElseIf nodeList(caddataIndex).ParentNode.Attributes.GetNamedItem("side").Value = "right" Then
                                             For n = 0 To .Count - 1
                                                 Select Case .Item(n).Name
                                                     Case "Kopfabrundung"
@@ -358,7 +358,7 @@ Friend Class ClBevelgear
                                             Next n
                                         End If
                                     End With
-                                Next cADDATA
+                                Next caddataIndex
                             End If
                             ' GetElementsByTagName matches the exact name, so TipPatch elements
                             ' are not picked up here. Only the first Patch is used.
@@ -409,7 +409,7 @@ Friend Class ClBevelgear
     Private Function createPoint3DArray(ByRef punkteNodeList As XmlNodeList) As Point3D()
         Dim nodeListItem As XmlNode
         Dim punkt As Point3D
-        Dim punktArray_1() As Point3D = Nothing
+        Dim punktArray() As Point3D = Nothing
         Dim vorherigerPunkt As Point3D = Nothing
         Dim letzterPunkt As Point3D = Nothing
         Dim punkteZaehler As Short = 0
@@ -434,8 +434,8 @@ Friend Class ClBevelgear
                 If i = punkteNodeList.Count - 1 Then
                     If Not gleichbleibenderPunkt Then
                         vorherigerPunkt = punkt
-                        ReDim Preserve punktArray_1(punkteZaehler)
-                        punktArray_1(punkteZaehler) = punkt
+                        ReDim Preserve punktArray(punkteZaehler)
+                        punktArray(punkteZaehler) = punkt
                         ' punkteZaehler is a Short, so more than 32767 kept points overflow and
                         ' throw.
                         punkteZaehler = punkteZaehler + 1
@@ -443,13 +443,13 @@ Friend Class ClBevelgear
                         ' A final point that would be dropped replaces the last kept one, so the
                         ' end of the section is kept exactly. With accuracy 0.01, points at x = 0,
                         ' 0.005, 1, 1.004 give 0 and 1.004.
-                        punktArray_1(punkteZaehler - 1) = punkt
+                        punktArray(punkteZaehler - 1) = punkt
                     End If
                 Else
                     If Not gleichbleibenderPunkt Then
                         vorherigerPunkt = punkt
-                        ReDim Preserve punktArray_1(punkteZaehler)
-                        punktArray_1(punkteZaehler) = punkt
+                        ReDim Preserve punktArray(punkteZaehler)
+                        punktArray(punkteZaehler) = punkt
                         punkteZaehler = punkteZaehler + 1
                     End If
 
@@ -457,17 +457,17 @@ Friend Class ClBevelgear
                 letzterPunkt = punkt
             End If
         Next i
-        If Not punktArray_1 Is Nothing Then
+        If Not punktArray Is Nothing Then
             ' A single kept point is padded to two entries, the second being the last point read.
             ' With only one point element, both entries are the same point.
-            If punktArray_1.Length < 2 Then
-                ReDim Preserve punktArray_1(1)
-                punktArray_1(punkteZaehler) = letzterPunkt
-            ElseIf punktArray_1(punkteZaehler - 1) IsNot letzterPunkt Then
-                punktArray_1(punkteZaehler - 1) = letzterPunkt
+            If punktArray.Length < 2 Then
+                ReDim Preserve punktArray(1)
+                punktArray(punkteZaehler) = letzterPunkt
+            ElseIf punktArray(punkteZaehler - 1) IsNot letzterPunkt Then
+                punktArray(punkteZaehler - 1) = letzterPunkt
             End If
         End If
-        createPoint3DArray = punktArray_1
+        createPoint3DArray = punktArray
     End Function
 
 
