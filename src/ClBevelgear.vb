@@ -12,8 +12,7 @@ Imports System.Xml.XPath
 ''' </summary>
 Friend Class ClBevelgear
     ''' <summary>
-    ''' This is the number of cutter profiles. The profile loops in SetData run 0 To 4 literally, so
-    ''' they must change together with this value.
+    ''' This is the number of cutter profiles.
     ''' </summary>
     Public Const ANZAHLPROFILE As Integer = 5
 
@@ -315,7 +314,7 @@ Friend Class ClBevelgear
                     ' Only the first child is tested, but five are read. With fewer than five
                     ' children, .Item(m) is Nothing, InnerText throws and SetData returns False.
                     If Not .Item(0) Is Nothing Then
-                        For m = 0 To 4
+                        For m = 0 To ANZAHLPROFILE - 1
                             ' Each child's text is the location of a separate profile XML
                             ' document. A new document per profile keeps the node lists of earlier
                             ' profiles bound to their own document.
@@ -380,7 +379,7 @@ Friend Class ClBevelgear
             ' A section missing from a profile leaves its list as Nothing, and createPoint3DArray
             ' throws on Nothing. All eight sections must therefore be present in all five profiles
             ' for SetData to succeed.
-            For i = 0 To 4
+            For i = 0 To ANZAHLPROFILE - 1
                 kopfabrundungLeftPunkteArray(i) = createPoint3DArray(nodeList_KopfabrundungLeft(i))
                 protuberanzgeradeLeftPunkteArray(i) = createPoint3DArray(nodeList_ProtuberanzgeradeLeft(i))
                 hauptschneideLeftPunkteArray(i) = createPoint3DArray(nodeList_HauptschneideLeft(i))
