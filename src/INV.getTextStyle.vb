@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Imports Inventor
-Imports Microsoft.Office.Interop.Excel
 Imports System.Xml
 
 

@@ -4,7 +4,6 @@ Imports Microsoft.VisualBasic
 Imports System
 Imports System.Math
 Imports Inventor
-Imports Microsoft.Office.Interop
 Imports System.Xml
 Partial Module INV
 
