@@ -241,7 +241,7 @@ ErrorHandler:
 
         On Error GoTo ErrorHandler
 
-        If InvApp Is Nothing = False Then
+        If InvApp IsNot Nothing Then
             InvApp.Visible = True
         End If
         oCadDoc = InvApp.ActiveDocument
@@ -261,7 +261,7 @@ ErrorHandler:
                 oCadDoc.AttributeManager.PurgeAttributeSets()
                 objAtSets = oCadDoc.AttributeManager.FindAttributeSets("AttribNameGALBEDOR")
                 For Each AttSet In objAtSets
-                    If AttSet.Item("GWJeA") Is Nothing = False Then
+                    If AttSet.Item("GWJeA") IsNot Nothing Then
                         ReDim Preserve newitem(i)
                         AttValue = AttSet.Item("GWJeA")
                         newitem(i) = AttValue.Value
@@ -302,16 +302,15 @@ ErrorHandler:
                 On Error GoTo 0
                 ' A calculation on the selected object takes priority over the count from the
                 ' whole part.
-                If AttSet Is Nothing = False Then
-                    If AttSet.Item("GWJeA") Is Nothing = False Then
+                If AttSet IsNot Nothing Then
+                    If AttSet.Item("GWJeA") IsNot Nothing Then
                         AttValue = AttSet.Item("GWJeA")
                         oSearchStr = "type=""" & calctype & """"
                         If InStr(AttValue.Value, oSearchStr) > 0 Then
                             If hstype <> Nothing Then
                                 oHsTypeStr = "typ=""" & hstype & """"
                                 If InStr(AttValue.Value, oHsTypeStr) > 0 Then
-                                    ' 36 is vbYesNo plus vbQuestion.
-                                    If MsgBox(lang.getText("msg_opencalcfrompart"), 36, lang.getText("msg_loadcalc")) = vbYes Then
+                                    If MsgBox(lang.getText("msg_opencalcfrompart"), MsgBoxStyle.YesNo + MsgBoxStyle.Question, lang.getText("msg_loadcalc")) = vbYes Then
                                         loaddataCAD = AttValue.Value
                                         GoTo Aufraeumen
                                     Else
@@ -332,7 +331,7 @@ ErrorHandler:
                                     loaddataCAD = AttValue.Value
                                     GoTo Aufraeumen
                                 Else
-                                    If MsgBox(lang.getText("msg_opencalcfrompart"), 36, lang.getText("msg_loadcalc")) = vbYes Then
+                                    If MsgBox(lang.getText("msg_opencalcfrompart"), MsgBoxStyle.YesNo + MsgBoxStyle.Question, lang.getText("msg_loadcalc")) = vbYes Then
                                         loaddataCAD = AttValue.Value
                                         GoTo Aufraeumen
                                     Else
@@ -350,7 +349,7 @@ ErrorHandler:
                 ' kind of calculation is duplicated, and "BREAK" is returned.
                 If FindCalcsCount > 1 Then
                     'multiple calculations FOUND!!
-                    If MsgBox(lang.getText("msg_opencalcfrompart"), 36, lang.getText("msg_loadcalc")) = vbYes Then
+                    If MsgBox(lang.getText("msg_opencalcfrompart"), MsgBoxStyle.YesNo + MsgBoxStyle.Question, lang.getText("msg_loadcalc")) = vbYes Then
 
                         Select Case calctype
                             Case "GearPair"
@@ -376,7 +375,7 @@ ErrorHandler:
                             If hstype <> Nothing Then
                                 oHsTypeStr = "typ=""" & hstype & """"
                                 If InStr(newitem(i), oHsTypeStr) > 0 Then
-                                    If MsgBox(lang.getText("msg_opencalcfrompart"), 36, lang.getText("msg_loadcalc")) = vbYes Then
+                                    If MsgBox(lang.getText("msg_opencalcfrompart"), MsgBoxStyle.YesNo + MsgBoxStyle.Question, lang.getText("msg_loadcalc")) = vbYes Then
                                         loaddataCAD = newitem(i)
                                     Else
                                         loaddataCAD = "---"
@@ -391,7 +390,7 @@ ErrorHandler:
                                 If FromDrawing = True Then
                                     loaddataCAD = newitem(i)
                                 Else
-                                    If MsgBox(lang.getText("msg_opencalcfrompart"), 36, lang.getText("msg_loadcalc")) = vbYes Then
+                                    If MsgBox(lang.getText("msg_opencalcfrompart"), MsgBoxStyle.YesNo + MsgBoxStyle.Question, lang.getText("msg_loadcalc")) = vbYes Then
                                         loaddataCAD = newitem(i)
                                     Else
                                         loaddataCAD = "---"
