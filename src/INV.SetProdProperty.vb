@@ -79,7 +79,7 @@ Partial Module INV
     ''' </summary>
     Public Sub SetProdProperty(ByRef type As Integer)
         Dim oDrawing As Inventor.DrawingDocument = Nothing
-        Dim oBMirror As Inventor.DrawingDocument = Nothing
+        Dim oActiveDrawing As Inventor.DrawingDocument = Nothing
         Dim oShape As Object = Nothing
         Dim oSketch As Inventor.Sketch = Nothing
         Dim zeilenHoehe As Double
@@ -107,7 +107,7 @@ Partial Module INV
         End If
 
         If Not oDrawing Is Nothing Then
-            oBMirror = InvApp.ActiveDocument
+            oActiveDrawing = InvApp.ActiveDocument
             zeilenHoehe = 2
             spaltenBreite = 40
             Dim pt_data As Inventor.Point2d
@@ -119,12 +119,12 @@ Partial Module INV
                 pt_data = InvApp.TransientGeometry.CreatePoint2d(0, 0)
             End If
 
-            makeTable(oBMirror.ActiveSheet, pt_data, type)
+            makeTable(oActiveDrawing.ActiveSheet, pt_data, type)
         End If
 
-        If Not oBMirror Is Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(oBMirror)
-            oBMirror = Nothing
+        If Not oActiveDrawing Is Nothing Then
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(oActiveDrawing)
+            oActiveDrawing = Nothing
         End If
         If Not oDrawing Is Nothing Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(oDrawing)
@@ -143,9 +143,9 @@ Fehler:
             Err.Clear()
         End If
 
-        If Not oBMirror Is Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(oBMirror)
-            oBMirror = Nothing
+        If Not oActiveDrawing Is Nothing Then
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(oActiveDrawing)
+            oActiveDrawing = Nothing
         End If
         If Not oDrawing Is Nothing Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(oDrawing)
@@ -168,10 +168,10 @@ Fehler:
     Private Function setprop(ByRef name As String, ByRef propvalue As Object, ByRef drawing As Object) As Boolean
         Dim oProperties As Inventor.PropertySets
         Dim oMySet As Inventor.PropertySet
-        Dim methodname As String = ""
+        Dim readValue As String = ""
 
         ' Errors are resumed here. If name does not exist, the assignment and the read both fail,
-        ' methodname stays "", and the comparison below adds the property. An empty propvalue
+        ' readValue stays "", and the comparison below adds the property. An empty propvalue
         ' therefore never creates a missing property.
         On Error Resume Next
         setprop = False
@@ -180,9 +180,9 @@ Fehler:
         ' The format id selects the document's user-defined (custom) property set.
         oMySet = oProperties.Item("{D5CDD505-2E9C-101B-9397-08002B2CF9AE}")
         oMySet.Item(name).Value = propvalue
-        methodname = oMySet.Item(name).Value
+        readValue = oMySet.Item(name).Value
 
-        If (Not (methodname = propvalue)) Then
+        If (Not (readValue = propvalue)) Then
             oMySet.Add(propvalue, name)
         End If
         ' Reached on every path, so the result is always True and does not tell whether the value

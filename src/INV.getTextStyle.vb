@@ -12,18 +12,18 @@ Partial Module INV
         Dim oTextStyle As Inventor.TextStyle = Nothing
         Dim oFontType As XmlNode = Nothing
         Dim tmpSize As Double
-        Dim bFoundTable As Boolean = False
+        Dim bFoundStyle As Boolean = False
 
 
         ' Reusing a style found by its exact name means repeated calls do not create another copy.
         For i As Integer = 1 To oTextStyles.Count
             If oTextStyles.Item(i).Name.Equals("GWJ_FontID" & fontID) Then
                 oTextStyle = oTextStyles.Item(i)
-                bFoundTable = True
+                bFoundStyle = True
             End If
 
         Next
-        If bFoundTable = False Then
+        If bFoundStyle = False Then
             ' A new style starts as a copy of the table's title style, and every property set
             ' below overrides it.
             oTextStyle = oCustomTable.TitleTextStyle.Copy("GWJ_FontID" & fontID)

@@ -13,9 +13,9 @@ Partial Module INV
         Dim oAttribSet As Inventor.AttributeSet = Nothing
         Dim oAttrib As Inventor.Attribute = Nothing
 
-        ' Any failure jumps to L0, which shows the error in a message box, clears it and releases
+        ' Any failure jumps to ErrorHandler, which shows the error in a message box, clears it and releases
         ' the objects, so the caller never sees an exception.
-        On Error GoTo L0
+        On Error GoTo ErrorHandler
         oAttribs = InvFeat.AttributeSets
 
         If oAttribs.NameIsUsed("AttribNameGWJ") Then
@@ -48,7 +48,7 @@ Partial Module INV
         End If
 
         Exit Sub
-L0:
+ErrorHandler:
         If Not Err.Number = 0 Then
             MsgBox(Err.Description, MsgBoxStyle.OkOnly, msgboxHeadline)
             Err.Clear()
