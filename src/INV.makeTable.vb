@@ -15,7 +15,7 @@ Partial Module INV
         Dim transGeo As Inventor.TransientGeometry = Nothing
         Dim sketchLine As Inventor.SketchLine = Nothing
         Dim anzahlSpalten As Integer
-        Dim Walzer As Integer
+        Dim anzahlZeilen As Integer
         Dim randfarbe As Inventor.Color = Nothing
         Dim nodeList As XmlNodeList
         Dim columnNodes As List(Of XmlNode) = Nothing
@@ -23,7 +23,7 @@ Partial Module INV
         Dim cellNodes As List(Of XmlNode) = Nothing
         Dim fontNodes As List(Of XmlNode) = Nothing
         Dim datanodes As List(Of XmlNode) = Nothing
-        Dim gridzeilenspaltenHeader As New List(Of XmlNode)
+        Dim visibleInserts As New List(Of XmlNode)
         Dim listIDs As New List(Of Integer)
         Try
             ' Templates live in an eAssistant folder under the user's roaming application data.
@@ -73,17 +73,17 @@ Partial Module INV
                 Dim gitternetzbreite As Double
                 Dim uberschrift As Boolean
                 Dim kopfzeile As Boolean
-                Dim listGridZellen As New List(Of String)
+                Dim hiddenColumnIDs As New List(Of String)
                 Dim value As String
                 Dim temp As String
                 Dim gesTable As CustomTable = Nothing
 
-                Dim newStyle As Inventor.DrawingStylesManager = Nothing
-                Dim newStyleMgt As Inventor.TableFormat = Nothing
+                Dim stylesManager As Inventor.DrawingStylesManager = Nothing
+                Dim oTableFormat As Inventor.TableFormat = Nothing
                 Dim schriftformat As TextStylesEnumerator = Nothing
                 Dim schriftstil As TextStyle = Nothing
                 Dim arrfontStyle(1) As TextStyle
-                Dim tbData() As String
+                Dim tbTitles() As String
 
                 nodeList = xmlDoc.GetElementsByTagName("FONTTYPE")
                 If Not nodeList Is Nothing Then
@@ -158,7 +158,7 @@ Partial Module INV
                     End If
                 End If
                 If Not columnNodes Is Nothing Then
-                    Walzer = 0
+                    anzahlZeilen = 0
                     kopfzeile = False
                     For Each xNode In columnNodes
                         If xNode.Name = "COLUMN" Then
@@ -173,7 +173,7 @@ Partial Module INV
                                 ' Ids of hidden columns are collected here and deleted after the
                                 ' table is built. That way data lookup still runs over all four
                                 ' columns.
-                                listGridZellen.Add(xNode.Attributes.GetNamedItem("id").Value)
+                                hiddenColumnIDs.Add(xNode.Attributes.GetNamedItem("id").Value)
                             End If
                         End If
                     Next
@@ -189,19 +189,19 @@ Partial Module INV
                         If xNode.Name = "INSERT" Then
                             Dim visib As Boolean = CType(xNode.Attributes.GetNamedItem("visible").Value, Boolean)
                             If visib Then
-                                ' Each visible INSERT becomes one table row, so Walzer ends up as
-                                ' the row count passed to Inventor.
-                                Walzer = Walzer + 1
+                                ' Each visible INSERT becomes one table row, so anzahlZeilen ends
+                                ' up as the row count passed to Inventor.
+                                anzahlZeilen = anzahlZeilen + 1
                                 rowIDID = Convert.ToInt32(xNode.Attributes.GetNamedItem("row").Value)
                                 For Each subNode In rowNodes
                                     If Convert.ToInt32(subNode.Attributes.GetNamedItem("id").Value) = rowIDID Then Exit For
                                 Next
-                                gridzeilenspaltenHeader.Add(xNode)
+                                visibleInserts.Add(xNode)
                             End If
                         End If
                     Next
                 End If
-                ReDim tbData((anzahlSpalten - 1))
+                ReDim tbTitles(anzahlSpalten - 1)
                 Dim columnCounter As Short
                 Dim rowCounter As Short
                 Dim CELL As String
@@ -210,20 +210,20 @@ Partial Module INV
                         xNode = columnNodes.Item(columnCounter)
                         CELL = lang.getText(xNode.Attributes.GetNamedItem("header").Value)
                         If CELL = "" Then CELL = " "
-                        tbData(columnCounter) = CELL
+                        tbTitles(columnCounter) = CELL
                     Else
-                        tbData(columnCounter) = ""
+                        tbTitles(columnCounter) = ""
                     End If
                 Next
-                Dim valueFont() As String
+                Dim tbContents() As String
                 ' Cell values are stored row by row, at index row * 4 + column. For example, row
                 ' 2, column 3 lands at 2 * 4 + 3 = 11.
-                ReDim valueFont(Walzer * anzahlSpalten - 1)
+                ReDim tbContents(anzahlZeilen * anzahlSpalten - 1)
                 Dim wert As String
                 Dim gridID As Short
-                For rowCounter = 0 To Walzer - 1
+                For rowCounter = 0 To anzahlZeilen - 1
                     For columnCounter = 0 To anzahlSpalten - 1
-                        xNode = gridzeilenspaltenHeader.Item(rowCounter)
+                        xNode = visibleInserts.Item(rowCounter)
                         subNode = columnNodes.Item(columnCounter)
                         ' Column ids are zero-based, but the INSERT attributes are named col1,
                         ' col2 and so on. An id of 0 therefore reads col1.
@@ -236,11 +236,11 @@ Partial Module INV
                         ' calculated value.
                         Select Case CELL
                             Case "col1"
-                                valueFont(rowCounter * anzahlSpalten + columnCounter) = lang.getText(wert)
+                                tbContents(rowCounter * anzahlSpalten + columnCounter) = lang.getText(wert)
                             Case "col2"
-                                valueFont(rowCounter * anzahlSpalten + columnCounter) = wert
+                                tbContents(rowCounter * anzahlSpalten + columnCounter) = wert
                             Case Else
-                                valueFont(rowCounter * anzahlSpalten + columnCounter) = GetTableData(wert)
+                                tbContents(rowCounter * anzahlSpalten + columnCounter) = GetTableData(wert)
                         End Select
 
                     Next
@@ -251,9 +251,9 @@ Partial Module INV
                     ' lengths are in centimetres. A width of 45 becomes 4.5.
                     tbLaenge(columnCounter) = Val(columnNodes.Item(columnCounter).Attributes.GetNamedItem("width").Value) / 10
                 Next
-                Dim tbHeight(Walzer - 1) As Double
-                For columnCounter = 0 To Walzer - 1
-                    xNode = gridzeilenspaltenHeader.Item(columnCounter)
+                Dim tbHeight(anzahlZeilen - 1) As Double
+                For columnCounter = 0 To anzahlZeilen - 1
+                    xNode = visibleInserts.Item(columnCounter)
                     rowIDID = Convert.ToInt32(xNode.Attributes.GetNamedItem("row").Value)
                     ' The loop relies on Exit For leaving subNode on the ROW whose id matches the
                     ' INSERT's row attribute. That ROW supplies the height.
@@ -264,20 +264,20 @@ Partial Module INV
                 Next
                 ' Inventor receives the column and row counts, the header array, the row-by-row
                 ' data, and the widths and heights in centimetres.
-                gesTable = oSheet.CustomTables.Add(headline, pnt, anzahlSpalten, Walzer, tbData, valueFont, tbLaenge, tbHeight)
+                gesTable = oSheet.CustomTables.Add(headline, pnt, anzahlSpalten, anzahlZeilen, tbTitles, tbContents, tbLaenge, tbHeight)
                 gesTable.ShowTitle = uberschrift
-                newStyleMgt = oSheet.CustomTables.CreateTableFormat
-                newStyle = InvApp.ActiveDocument.StylesManager
-                schriftformat = newStyle.TextStyles
+                oTableFormat = oSheet.CustomTables.CreateTableFormat
+                stylesManager = InvApp.ActiveDocument.StylesManager
+                schriftformat = stylesManager.TextStyles
                 If rand Then
-                    newStyleMgt.InsideLineColor = randfarbe
+                    oTableFormat.InsideLineColor = randfarbe
                     ' Line weights from the template are divided by 10, as widths and heights are.
-                    newStyleMgt.InsideLineWeight = gitternetzbreite / 10
-                    newStyleMgt.OutsideLineColor = randfarbe
-                    newStyleMgt.OutsideLineWeight = randbreite / 10
+                    oTableFormat.InsideLineWeight = gitternetzbreite / 10
+                    oTableFormat.OutsideLineColor = randfarbe
+                    oTableFormat.OutsideLineWeight = randbreite / 10
                     ' The border and grid override is applied only when the TABLE's userstyle is
                     ' true. Otherwise the sheet's default table format stays.
-                    gesTable.OverrideFormat = newStyleMgt
+                    gesTable.OverrideFormat = oTableFormat
                 End If
                 If globaleSchrift Then
                     If uberschrift Then
@@ -303,7 +303,7 @@ Partial Module INV
                             ' a ";", fontid keeps the TABLE font.
                             For rowCounter = 0 To temp.Length - 1
                                 If temp(rowCounter) = ";" Then
-                                    fontid = Convert.ToInt32(temp.Substring(0, rowCounter - 0))
+                                    fontid = Convert.ToInt32(temp.Substring(0, rowCounter))
                                     Exit For
                                 End If
                             Next
@@ -329,7 +329,7 @@ Partial Module INV
                     ' the first visible INSERT's row, through the same row, cell and font-string
                     ' chain as the header.
                     If fontinhaltid = 0 Then
-                        rowIDID = Convert.ToInt32(gridzeilenspaltenHeader.Item(0).Attributes.GetNamedItem("row").Value)
+                        rowIDID = Convert.ToInt32(visibleInserts.Item(0).Attributes.GetNamedItem("row").Value)
                         For Each subNode In rowNodes
                             If Convert.ToInt32(subNode.Attributes.GetNamedItem("id").Value) = rowIDID Then Exit For
                         Next
@@ -340,7 +340,7 @@ Partial Module INV
                         temp = subNode.Attributes.GetNamedItem("font").Value
                         For rowCounter = 0 To temp.Length - 1
                             If temp(rowCounter) = ";" Then
-                                fontinhaltid = Convert.ToInt32(temp.Substring(0, rowCounter - 0))
+                                fontinhaltid = Convert.ToInt32(temp.Substring(0, rowCounter))
                                 Exit For
                             End If
                         Next
@@ -416,10 +416,10 @@ Partial Module INV
                 ' Columns are removed only after every column has been filled and justified. The
                 ' hidden ids are in column order, so they are taken from the last back, and a
                 ' deletion never shifts a column still to be deleted.
-                If listGridZellen.Count > 0 Then
-                    For columnCounter = listGridZellen.Count - 1 To 0 Step -1
+                If hiddenColumnIDs.Count > 0 Then
+                    For columnCounter = hiddenColumnIDs.Count - 1 To 0 Step -1
                         For rowCounter = 1 To anzahlSpalten
-                            If listGridZellen.Item(columnCounter) = columnNodes.Item(rowCounter - 1).Attributes.GetNamedItem("id").Value Then
+                            If hiddenColumnIDs.Item(columnCounter) = columnNodes.Item(rowCounter - 1).Attributes.GetNamedItem("id").Value Then
                                 gesTable.Columns.Item(rowCounter).Delete()
                                 Exit For
                             End If
@@ -441,7 +441,7 @@ Partial Module INV
         cellNodes = Nothing
         fontNodes = Nothing
         datanodes = Nothing
-        gridzeilenspaltenHeader.Clear()
+        visibleInserts.Clear()
 
         If Not transGeo Is Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(transGeo)
