@@ -38,9 +38,9 @@ Partial Module INV
         Dim objPartFeature As Inventor.PartFeature
         Dim innenDurchm As Double
         Dim aktuellerSketch As Inventor.PlanarSketch = Nothing
-        Dim objExtrudeDef As Inventor.ExtrudeFeature = Nothing
+        Dim objExtrudeFeature As Inventor.ExtrudeFeature = Nothing
         Dim dimValue As Double
-        Dim obj As Inventor.SketchCircle = Nothing
+        Dim boreCircle As Inventor.SketchCircle = Nothing
         Dim centerPoint As Inventor.Point2d = Nothing
         Dim dimConstraint As Inventor.DiameterDimConstraint = Nothing
         Dim objNewCol As Inventor.ObjectCollection = Nothing
@@ -166,7 +166,7 @@ Partial Module INV
 
                 If oParameter.Name = strName & "_eA_lw" Then
                     oParameter.Value = (gear.b / 10)
-                    objExtrudeDef = objPartFeature
+                    objExtrudeFeature = objPartFeature
                 End If
 
                 If oParameter.Name = strName & "_eA_Anz" Then
@@ -207,7 +207,7 @@ Partial Module INV
 
             'Profil neu zuweisen
             objProfile = aktuellerSketch.Profiles.AddForSolid(False, objNewCol)
-            objExtrudeDef.Profile = (objProfile)
+            objExtrudeFeature.Profile = (objProfile)
 
         End If
 
@@ -216,11 +216,11 @@ Partial Module INV
         If Not BlnInnenD And gear.Innendurchmesser > 0 Then
 
             'neu erzeugen
-            obj = aktuellerSketch.SketchCircles.AddByCenterRadius(tg.CreatePoint2d(0, 0), (Math.Abs(gear.Innendurchmesser) / 20))
+            boreCircle = aktuellerSketch.SketchCircles.AddByCenterRadius(tg.CreatePoint2d(0, 0), (Math.Abs(gear.Innendurchmesser) / 20))
 
             ' This point only places the dimension text.
             centerPoint = tg.CreatePoint2d((gear.Innendurchmesser / 20), (gear.Innendurchmesser / 20))
-            dimConstraint = aktuellerSketch.DimensionConstraints.AddDiameter(obj, centerPoint)
+            dimConstraint = aktuellerSketch.DimensionConstraints.AddDiameter(boreCircle, centerPoint)
 
             'eindeutigen Namen erstellen
             oParameter = dimConstraint.Parameter
@@ -231,15 +231,15 @@ Partial Module INV
             oParameter.Name = strName & "_eA_di"
 
             ' constraints hinzufügen (Festpunkt)
-            aktuellerSketch.GeometricConstraints.AddGround(obj.CenterSketchPoint)
+            aktuellerSketch.GeometricConstraints.AddGround(boreCircle.CenterSketchPoint)
 
             'neue Collection für Profildefiniton aufbauen
             objNewCol = InvApp.TransientObjects.CreateObjectCollection()
-            objNewCol.Add(obj)
+            objNewCol.Add(boreCircle)
 
             'Profil neu zuweisen
             objProfile = aktuellerSketch.Profiles.AddForSolid(True, objNewCol)
-            objExtrudeDef.Profile = (objProfile)
+            objExtrudeFeature.Profile = (objProfile)
 
         End If
 
@@ -312,15 +312,15 @@ Partial Module INV
             aktuellerSketch = Nothing
         End If
 
-        If Not objExtrudeDef Is Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objExtrudeDef)
-            objExtrudeDef = Nothing
+        If Not objExtrudeFeature Is Nothing Then
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(objExtrudeFeature)
+            objExtrudeFeature = Nothing
         End If
 
 
-        If Not obj Is Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(obj)
-            obj = Nothing
+        If Not boreCircle Is Nothing Then
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(boreCircle)
+            boreCircle = Nothing
         End If
 
         If Not dimConstraint Is Nothing Then
@@ -398,11 +398,11 @@ Partial Module INV
         Dim maxPos As Double
         Dim leng As Double
         Dim iZaehler As Short
-        Dim check As Integer
+        Dim lineIndex As Integer
         Dim sIntDmr2 As Double
         Dim xmlEle As System.Xml.XmlElement = Nothing
         Dim xmlAttr As System.Xml.XmlAttribute = Nothing
-        Dim check2 As Short
+        Dim segLineCount As Short
 
         'Temporäres Geometrieobjekt erzeugen
         tg = InvApp.TransientGeometry
@@ -416,7 +416,7 @@ Partial Module INV
 
         partDoc = InvApp.ActiveDocument
 
-        iZaehler = 0 : maxPos = 0 : sIntDmr2 = 0 : check = 0 : check2 = 0 : leng = 0 : maxDmr = 0
+        iZaehler = 0 : maxPos = 0 : sIntDmr2 = 0 : lineIndex = 0 : segLineCount = 0 : leng = 0 : maxDmr = 0
 
         For i As Integer = 0 To shaft.CountSegments() - 1
             If shaft.GetSegment(i).SegD1 > maxDmr Then maxDmr = shaft.GetSegment(i).SegD1
@@ -462,20 +462,20 @@ Partial Module INV
             If Not sIntDmr2 = d Then
                 lastPt(0) = sketchPoints.Add(tg.CreatePoint2d(maxPos, d))
                 If iZaehler = 0 Then
-                    alleLinien(check) = sketchLines.AddByTwoPoints(firstPoint, lastPt(0))
+                    alleLinien(lineIndex) = sketchLines.AddByTwoPoints(firstPoint, lastPt(0))
                 Else
-                    alleLinien(check) = sketchLines.AddByTwoPoints(lastPt(1), lastPt(0))
+                    alleLinien(lineIndex) = sketchLines.AddByTwoPoints(lastPt(1), lastPt(0))
                 End If
                 'Und hier gleich eine vertikale Kantenbedingung einfügen
-                objBaseSketch.GeometricConstraints.AddVertical(alleLinien(check))
+                objBaseSketch.GeometricConstraints.AddVertical(alleLinien(lineIndex))
                 'neuen Value dem XML-Attribut übergeben
                 iKey = partDoc.ReferenceKeyManager.CreateKeyContext()
-                alleLinien(check).GetReferenceKey(bKey, iKey)
+                alleLinien(lineIndex).GetReferenceKey(bKey, iKey)
                 xmlAttr.Value = partDoc.ReferenceKeyManager.KeyToString(bKey)
-                check = check + 1
-                ' alleLinien is kept one slot longer than the lines drawn, so alleLinien(check) is
-                ' always the next free entry.
-                ReDim Preserve alleLinien(check)
+                lineIndex = lineIndex + 1
+                ' alleLinien is kept one slot longer than the lines drawn, so
+                ' alleLinien(lineIndex) is always the next free entry.
+                ReDim Preserve alleLinien(lineIndex)
             End If
 
             'Attribut-Node dem Element hinzufügen
@@ -485,15 +485,15 @@ Partial Module INV
             ' With a zero first diameter no step line is drawn and lastPt(0) is still unset, so
             ' the line must start at firstPoint.
             If iZaehler = 0 And d = 0 Then
-                alleLinien(check) = sketchLines.AddByTwoPoints(firstPoint, lastPt(1))
+                alleLinien(lineIndex) = sketchLines.AddByTwoPoints(firstPoint, lastPt(1))
             Else
-                alleLinien(check) = sketchLines.AddByTwoPoints(lastPt(0), lastPt(1))
+                alleLinien(lineIndex) = sketchLines.AddByTwoPoints(lastPt(0), lastPt(1))
             End If
 
             'neuen Value dem XML-Attribut übergeben
             xmlAttr = xmlDoc.CreateAttribute("hID")
             iKey = partDoc.ReferenceKeyManager.CreateKeyContext()
-            alleLinien(check).GetReferenceKey(bKey, iKey)
+            alleLinien(lineIndex).GetReferenceKey(bKey, iKey)
             xmlAttr.Value = partDoc.ReferenceKeyManager.KeyToString(bKey)
 
             'Attribut-Node dem Element hinzufügen
@@ -503,18 +503,18 @@ Partial Module INV
             xmlDoc.DocumentElement.AppendChild(xmlEle)
 
             'neue Linie im Linienarray ablegen
-            ReDim Preserve line(check2)
-            ReDim Preserve skId(check2)
-            line(check2) = alleLinien(check)
-            skId(check2) = shaft.GetSegment(iZaehler).SegID
-            check2 = check2 + 1
+            ReDim Preserve line(segLineCount)
+            ReDim Preserve skId(segLineCount)
+            line(segLineCount) = alleLinien(lineIndex)
+            skId(segLineCount) = shaft.GetSegment(iZaehler).SegID
+            segLineCount = segLineCount + 1
 
             point = tg.CreatePoint2d(leng, maxDmr)
             ' The dimension runs from the very first sketch point to the end of this segment, so
             ' each _l parameter holds the running length from the shaft start, not the segment
             ' length. For example, segments of 50 mm and 30 mm give 5 cm and 8 cm.
             dimension = objBaseSketch.DimensionConstraints.AddTwoPointDistance(alleLinien(0).StartSketchPoint,
-                                                                      alleLinien(check).EndSketchPoint,
+                                                                      alleLinien(lineIndex).EndSketchPoint,
                                                                       Inventor.DimensionOrientationEnum.kHorizontalDim,
                                                                       point)
             objParam = dimension.Parameter
@@ -523,8 +523,8 @@ Partial Module INV
 
             leng = leng + width
             maxDmr = maxDmr + 2
-            check = check + 1
-            ReDim Preserve alleLinien(check)
+            lineIndex = lineIndex + 1
+            ReDim Preserve alleLinien(lineIndex)
             maxPos = maxPos + width
             sIntDmr2 = d22
         Next
@@ -532,7 +532,7 @@ Partial Module INV
         ' The outline is closed by a vertical line down to the axis and the axis line back to the
         ' origin.
         lastPt(0) = sketchPoints.Add(tg.CreatePoint2d(maxPos, 0))
-        alleLinien(check) = sketchLines.AddByTwoPoints(lastPt(1), lastPt(0))
+        alleLinien(lineIndex) = sketchLines.AddByTwoPoints(lastPt(1), lastPt(0))
 
         'neues XML-Element erzeugen
         xmlEle = xmlDoc.CreateElement("ende")
@@ -540,12 +540,12 @@ Partial Module INV
         xmlAttr = xmlDoc.CreateAttribute("vID")
         'neuen Value dem XML-Attribut übergeben
         iKey = partDoc.ReferenceKeyManager.CreateKeyContext()
-        alleLinien(check).GetReferenceKey(bKey, iKey)
+        alleLinien(lineIndex).GetReferenceKey(bKey, iKey)
         xmlAttr.Value = partDoc.ReferenceKeyManager.KeyToString(bKey)
         'Attribut An ein vorhandenes Element anfügen
         xmlEle.SetAttributeNode(xmlAttr)
         'Vertikale Kantenbedingung einfügen
-        objBaseSketch.GeometricConstraints.AddVertical(alleLinien(check))
+        objBaseSketch.GeometricConstraints.AddVertical(alleLinien(lineIndex))
 
 
         ' objSkL lies on the axis and is the datum for every _d1 and _d2 offset dimension below.
@@ -561,7 +561,7 @@ Partial Module INV
         xmlEle.SetAttributeNode(xmlAttr)
         xmlDoc.DocumentElement.AppendChild(xmlEle)
 
-        For i As Integer = 0 To check2 - 1
+        For i As Integer = 0 To segLineCount - 1
             'vertikale Linie einfügen
             point = tg.CreatePoint2d(line(i).StartSketchPoint.Geometry.X, -1)
             ' The offset from the axis line is the segment radius at its start point.
@@ -569,7 +569,7 @@ Partial Module INV
             objParam = dimSkVPhysIntDist.Parameter
             objParam.Name = strName & "_eA_ID" & skId(i) & "_d1"
 
-            If i < check2 - 1 Then
+            If i < segLineCount - 1 Then
                 ' No _d2 is added where the next segment starts at the same height, because that
                 ' shared point gets the next segment's _d1. The last segment always gets its _d2.
                 If Not line(i).EndSketchPoint.Geometry.Y = line(i + 1).StartSketchPoint.Geometry.Y Then
