@@ -136,7 +136,7 @@ Partial Module INV
 
         Dim sketchname As String = ""
         Dim PAbschnittstext As String = ""
-        Dim dblCX, dblCY, dblEX As Double
+        Dim dblCX, dblLength, dblEX As Double
         Dim Hollow_Ax, Hollow_Ay As Double
         Dim Hollow_By As Double
         Dim Hollow_xMAX As Double
@@ -154,9 +154,9 @@ Partial Module INV
         oDoc = InvApp.ActiveDocument
         oTG = InvApp.TransientGeometry
 
-        Dim rringPoints(0) As SketchLine
+        Dim rhoLines(0) As SketchLine
         Dim hohlgeneral(0) As SketchLine
-        Dim rhoPoint(0) As Integer
+        Dim rhoSegID(0) As Integer
         Dim rhoZaehler As Short
         Dim hohlgeneralZaehler As Short
 
@@ -197,7 +197,7 @@ Partial Module INV
             dblEX += 2
             ' Example: length 30, D1 20, D2 10 at dblCX 0 gives a bore line from (0, 1) to (3,
             ' 0.5).
-            dblCY = shaft.GetHollowSegment(SegNum).SegLength / 10
+            dblLength = shaft.GetHollowSegment(SegNum).SegLength / 10
             Hollow_Ay = shaft.GetHollowSegment(SegNum).SegD1 / 20
             If shaft.GetHollowSegment(SegNum).SegD1 = shaft.GetHollowSegment(SegNum).SegD2 Then
                 Hollow_By = Hollow_Ay
@@ -246,7 +246,7 @@ Partial Module INV
             If hohlNull = False Then
 
                 objSketchTGPoints(0) = objSketchPoints.Add(oTG.CreatePoint2d(dblCX, Hollow_Ay), False)
-                objSketchTGPoints(1) = objSketchPoints.Add(oTG.CreatePoint2d(dblCX + dblCY, Hollow_By), False)
+                objSketchTGPoints(1) = objSketchPoints.Add(oTG.CreatePoint2d(dblCX + dblLength, Hollow_By), False)
 
                 objSketchHlines(nut) = objSketchLines.AddByTwoPoints(objSketchTGPoints(0), objSketchTGPoints(1))
 
@@ -260,10 +260,10 @@ Partial Module INV
 
                 ' Parallel arrays pairing each bore line with its SegID for the radius dimensions
                 ' below. CInt throws if SegID is not numeric.
-                ReDim Preserve rringPoints(rhoZaehler)
-                ReDim Preserve rhoPoint(rhoZaehler)
-                rringPoints(rhoZaehler) = objSketchHlines(nut)
-                rhoPoint(rhoZaehler) = CInt(shaft.GetHollowSegment(SegNum).SegID)
+                ReDim Preserve rhoLines(rhoZaehler)
+                ReDim Preserve rhoSegID(rhoZaehler)
+                rhoLines(rhoZaehler) = objSketchHlines(nut)
+                rhoSegID(rhoZaehler) = CInt(shaft.GetHollowSegment(SegNum).SegID)
                 rhoZaehler += 1
 
 
@@ -337,7 +337,7 @@ Partial Module INV
 
             End If
 
-            dblCX += dblCY
+            dblCX += dblLength
 
             Hollow_Ax = Hollow_By
             If Hollow_Ay = 0 And Hollow_By = 0 Then
@@ -412,55 +412,55 @@ Partial Module INV
         End If
 
         For rhoIndex As Integer = 0 To rhoZaehler - 1
-            If rringPoints(rhoIndex).StartSketchPoint.Geometry.Y <> 0 Then
+            If rhoLines(rhoIndex).StartSketchPoint.Geometry.Y <> 0 Then
                 For i As Integer = 0 To hohlgeneral.Length - 1
                     ' Axis lines sit in hohlgeneral in increasing x and each starts at its run's
                     ' right end, so the first one starting at or beyond this point belongs to the
                     ' same closed loop.
-                    If rringPoints(rhoIndex).StartSketchPoint.Geometry.X <= hohlgeneral(i).StartSketchPoint.Geometry.X Then
+                    If rhoLines(rhoIndex).StartSketchPoint.Geometry.X <= hohlgeneral(i).StartSketchPoint.Geometry.X Then
                         rhoHline = hohlgeneral(i)
                         Exit For
                     End If
                 Next
 
-                point2d = oTG.CreatePoint2d(rringPoints(rhoIndex).StartSketchPoint.Geometry.X, -1)
-                objSketchDimension = objBaseSketch.DimensionConstraints.AddOffset(rhoHline, rringPoints(rhoIndex).StartSketchPoint, point2d, False, False)
+                point2d = oTG.CreatePoint2d(rhoLines(rhoIndex).StartSketchPoint.Geometry.X, -1)
+                objSketchDimension = objBaseSketch.DimensionConstraints.AddOffset(rhoHline, rhoLines(rhoIndex).StartSketchPoint, point2d, False, False)
                 param = objSketchDimension.Parameter
-                param.Name = sketchname & "_eA_ID" & rhoPoint(rhoIndex) & "_d1"
+                param.Name = sketchname & "_eA_ID" & rhoSegID(rhoIndex) & "_d1"
 
             End If
             If rhoIndex < rhoZaehler - 1 Then
                 ' And binds tighter than Or here, so this skips the end point when it coincides
                 ' with the next bore line's start (that point gets the next line's d1) or when it
                 ' lies on the axis.
-                If Not (rringPoints(rhoIndex).EndSketchPoint.Geometry.Y = rringPoints(rhoIndex + 1).StartSketchPoint.Geometry.Y And rringPoints(rhoIndex).EndSketchPoint.Geometry.X = rringPoints(rhoIndex + 1).StartSketchPoint.Geometry.X Or rringPoints(rhoIndex).EndSketchPoint.Geometry.Y = 0) Then
+                If Not (rhoLines(rhoIndex).EndSketchPoint.Geometry.Y = rhoLines(rhoIndex + 1).StartSketchPoint.Geometry.Y And rhoLines(rhoIndex).EndSketchPoint.Geometry.X = rhoLines(rhoIndex + 1).StartSketchPoint.Geometry.X Or rhoLines(rhoIndex).EndSketchPoint.Geometry.Y = 0) Then
                     For i As Integer = 0 To hohlgeneral.Length - 1
-                        If rringPoints(rhoIndex).EndSketchPoint.Geometry.X <= hohlgeneral(i).StartSketchPoint.Geometry.X Then
+                        If rhoLines(rhoIndex).EndSketchPoint.Geometry.X <= hohlgeneral(i).StartSketchPoint.Geometry.X Then
                             rhoHline = hohlgeneral(i)
                             Exit For
                         End If
                     Next
 
                     ' Offset from the d1 text at y = -1 so neighbouring labels do not overlap.
-                    point2d = oTG.CreatePoint2d(rringPoints(rhoIndex).EndSketchPoint.Geometry.X - 1, -2)
-                    objSketchDimension = objBaseSketch.DimensionConstraints.AddOffset(rhoHline, rringPoints(rhoIndex).EndSketchPoint, point2d, False, False)
+                    point2d = oTG.CreatePoint2d(rhoLines(rhoIndex).EndSketchPoint.Geometry.X - 1, -2)
+                    objSketchDimension = objBaseSketch.DimensionConstraints.AddOffset(rhoHline, rhoLines(rhoIndex).EndSketchPoint, point2d, False, False)
                     param = objSketchDimension.Parameter
-                    param.Name = sketchname & "_eA_ID" & rhoPoint(rhoIndex) & "_d2"
+                    param.Name = sketchname & "_eA_ID" & rhoSegID(rhoIndex) & "_d2"
 
                 End If
-            ElseIf rringPoints(rhoIndex).EndSketchPoint.Geometry.Y <> 0 Then
+            ElseIf rhoLines(rhoIndex).EndSketchPoint.Geometry.Y <> 0 Then
 
                 For i As Integer = 0 To hohlgeneral.Length - 1
-                    If rringPoints(rhoIndex).EndSketchPoint.Geometry.X <= hohlgeneral(i).StartSketchPoint.Geometry.X Then
+                    If rhoLines(rhoIndex).EndSketchPoint.Geometry.X <= hohlgeneral(i).StartSketchPoint.Geometry.X Then
                         rhoHline = hohlgeneral(i)
                         Exit For
                     End If
                 Next
 
-                point2d = oTG.CreatePoint2d(rringPoints(rhoIndex).EndSketchPoint.Geometry.X, -1)
-                objSketchDimension = objBaseSketch.DimensionConstraints.AddOffset(rhoHline, rringPoints(rhoIndex).EndSketchPoint, point2d, False, False)
+                point2d = oTG.CreatePoint2d(rhoLines(rhoIndex).EndSketchPoint.Geometry.X, -1)
+                objSketchDimension = objBaseSketch.DimensionConstraints.AddOffset(rhoHline, rhoLines(rhoIndex).EndSketchPoint, point2d, False, False)
                 param = objSketchDimension.Parameter
-                param.Name = sketchname & "_eA_ID" & rhoPoint(rhoIndex) & "_d2"
+                param.Name = sketchname & "_eA_ID" & rhoSegID(rhoIndex) & "_d2"
             End If
         Next
 
@@ -568,11 +568,11 @@ Partial Module INV
                 End If
             Next
         End If
-        If rringPoints IsNot Nothing Then
-            For i As Integer = 0 To rringPoints.Length - 1
-                If rringPoints(i) IsNot Nothing Then
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(rringPoints(i))
-                    rringPoints(i) = Nothing
+        If rhoLines IsNot Nothing Then
+            For i As Integer = 0 To rhoLines.Length - 1
+                If rhoLines(i) IsNot Nothing Then
+                    System.Runtime.InteropServices.Marshal.ReleaseComObject(rhoLines(i))
+                    rhoLines(i) = Nothing
                 End If
             Next
         End If
