@@ -122,40 +122,40 @@ Friend Class ClGearPoint
 	End Function
 	
 	''' <summary>
-	''' Perpendicular bisector as y = intAvY * x + intAvX. For example, (0,0) and (2,2) give slope
-	''' -1 and intercept 2. A horizontal pair gives a vertical bisector, passed in inf with slope
+	''' Perpendicular bisector as y = slope * x + intercept. For example, (0,0) and (2,2) give slope
+	''' -1 and intercept 2. A horizontal pair gives a vertical bisector, passed in verticalX with slope
 	''' and intercept 0. Coinciding points return Nothing.
 	''' </summary>
 	Public Function bisectorSide(ByVal point As ClGearPoint) As ClLine
 		
 		
-		Dim intAvX As Double
-		Dim intAvY As Double
+		Dim intercept As Double
+		Dim slope As Double
 		Dim xThis As Double
 		Dim xThat As Double
 		Dim yThis As Double
 		Dim yThat As Double
-		Dim inf As Double
+		Dim verticalX As Double
 		
 		
 		If distance(point) <> 0 Then
-			inf = 0
-			intAvY = 0
-			intAvX = 0
+			verticalX = 0
+			slope = 0
+			intercept = 0
 			xThis = x
 			yThis = y
 			xThat = point.xCoord
 			yThat = point.yCoord
 			'if both ys are the same then the equation is undefined for the slope
 			If yThis = yThat Then
-				inf = 0.5 * (xThis + xThat)
+				verticalX = 0.5 * (xThis + xThat)
 			Else
 				
-				intAvY = (((xThis - xThat) * -1) / (yThis - yThat))
-				intAvX = ((Math.Pow(xThis, 2) - Math.Pow(xThat, 2) + Math.Pow(yThis, 2) - Math.Pow(yThat, 2)) / (2 * (yThis - yThat)))
+				slope = (((xThis - xThat) * -1) / (yThis - yThat))
+				intercept = ((Math.Pow(xThis, 2) - Math.Pow(xThat, 2) + Math.Pow(yThis, 2) - Math.Pow(yThat, 2)) / (2 * (yThis - yThat)))
 				
 			End If
-			bisectorSide = New ClLine(inf, intAvY, intAvX)
+			bisectorSide = New ClLine(verticalX, slope, intercept)
 			Exit Function
 		End If
 		
