@@ -52,16 +52,7 @@ Friend Class ClGearPoint
 	
 	Public Function distance(ByVal point As ClGearPoint) As Double
 		
-		Dim thisX As Double
-		Dim thisY As Double
-		Dim thatX As Double
-		Dim thatY As Double
-		thisX = x
-		thisY = y
-		thatX = point.xCoord
-		thatY = point.yCoord
-		
-		distance = Math.Sqrt(Math.Pow((thatX - thisX), 2) + Math.Pow((thatY - thisY), 2))
+		distance = Math.Sqrt(Math.Pow((point.xCoord - x), 2) + Math.Pow((point.yCoord - y), 2))
 		
 	End Function
 	
@@ -72,16 +63,12 @@ Friend Class ClGearPoint
 	''' </summary>
 	Public Function angle(ByVal point As ClGearPoint) As Double
 		
-		Dim thisY As Double
-		Dim thatY As Double
 		Dim d As Double
 		Dim dp As Double
 		Dim av As Double
 		Dim quad As Integer
 		quad = getQuadrant(point)
-		thatY = point.yCoord
-		thisY = y
-		dp = thatY - thisY
+		dp = point.yCoord - y
 		d = distance(point)
 		av = Math.Asin(Math.Abs(dp / d)) * 180 / Math.PI
 		If quad = 2 Then
@@ -100,21 +87,13 @@ Friend Class ClGearPoint
 	''' </summary>
 	Public Function getQuadrant(ByVal point As ClGearPoint) As Integer
 		
-		Dim thisX As Double
-		Dim thisY As Double
-		Dim thatX As Double
-		Dim thatY As Double
-		thisX = x
-		thatX = point.xCoord
-		thisY = y
-		thatY = point.yCoord
-		If (thisX - thatX) >= 0 And (thisY - thatY) >= 0 Then
+		If (x - point.xCoord) >= 0 And (y - point.yCoord) >= 0 Then
 			getQuadrant = 1
-		ElseIf (thisX - thatX) < 0 And (thisY - thatY) >= 0 Then 
+		ElseIf (x - point.xCoord) < 0 And (y - point.yCoord) >= 0 Then 
 			getQuadrant = 2
-		ElseIf (thisX - thatX) < 0 And (thisY - thatY) < 0 Then 
+		ElseIf (x - point.xCoord) < 0 And (y - point.yCoord) < 0 Then 
 			getQuadrant = 3
-		ElseIf (thisX - thatX) >= 0 And (thisY - thatY) < 0 Then 
+		ElseIf (x - point.xCoord) >= 0 And (y - point.yCoord) < 0 Then 
 			getQuadrant = 4
 		Else
 			getQuadrant = -1
@@ -131,10 +110,6 @@ Friend Class ClGearPoint
 		
 		Dim intercept As Double
 		Dim slope As Double
-		Dim xThis As Double
-		Dim xThat As Double
-		Dim yThis As Double
-		Dim yThat As Double
 		Dim verticalX As Double
 		
 		
@@ -142,17 +117,13 @@ Friend Class ClGearPoint
 			verticalX = 0
 			slope = 0
 			intercept = 0
-			xThis = x
-			yThis = y
-			xThat = point.xCoord
-			yThat = point.yCoord
 			'if both ys are the same then the equation is undefined for the slope
-			If yThis = yThat Then
-				verticalX = 0.5 * (xThis + xThat)
+			If y = point.yCoord Then
+				verticalX = 0.5 * (x + point.xCoord)
 			Else
 				
-				slope = (((xThis - xThat) * -1) / (yThis - yThat))
-				intercept = ((Math.Pow(xThis, 2) - Math.Pow(xThat, 2) + Math.Pow(yThis, 2) - Math.Pow(yThat, 2)) / (2 * (yThis - yThat)))
+				slope = (((x - point.xCoord) * -1) / (y - point.yCoord))
+				intercept = ((Math.Pow(x, 2) - Math.Pow(point.xCoord, 2) + Math.Pow(y, 2) - Math.Pow(point.yCoord, 2)) / (2 * (y - point.yCoord)))
 				
 			End If
 			bisectorSide = New ClLine(verticalX, slope, intercept)

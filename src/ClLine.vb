@@ -35,15 +35,9 @@ Friend Class ClLine
             If (p2.xCoord - p1.xCoord) = 0 Then
                 Me.y = p1.xCoord
             Else
-                Dim x1, x2, y1, y2 As Double
-                x1 = p1.xCoord
-                y1 = p1.yCoord
-                x2 = p2.xCoord
-                y2 = p2.yCoord
-
                 ' For example, (1, 3) and (3, 7) give m = 2 and b = 7 - 2*3 = 1.
-                Me.m = (y2 - y1) / (x2 - x1)
-                Me.b = (y2 - Me.m * x2)
+                Me.m = (p2.yCoord - p1.yCoord) / (p2.xCoord - p1.xCoord)
+                Me.b = (p2.yCoord - Me.m * p2.xCoord)
             End If
         End If
     End Sub
@@ -98,7 +92,7 @@ Friend Class ClLine
             Exit Function
         End If
 
-        Dim yCoord, xCoord, b_2, b_1, m_2, m_1 As Double
+        Dim yCoord, xCoord As Double
 
         ' For one horizontal and one vertical line, x comes from the vertical line's y field and y
         ' from the horizontal line's b.
@@ -146,17 +140,12 @@ Friend Class ClLine
 
         ' For sloped lines, x = (b2 - b1) / (m1 - m2), and m1 <> m2 follows from the parallel test
         ' above. For example, y = 2x + 1 and y = -x + 4 give x = 3 / 3 = 1 and y = 3.
-        m_1 = Me.m
-        m_2 = line.mVal
-        b_1 = Me.b
-        b_2 = line.bVal
-
         'the first equation is the equation for the x coordinate, the second equation is the eq. for the
         'y coordinate
         Dim numerator, denominator As Double
 
-        denominator = m_1 - m_2
-        numerator = b_1 - b_2
+        denominator = Me.m - line.mVal
+        numerator = Me.b - line.bVal
 
         xCoord = numerator * (-1) / denominator
         yCoord = xCoord * Me.m + Me.b
