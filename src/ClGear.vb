@@ -1133,15 +1133,15 @@ Friend Class ClGear
     ''' mirrored points. feetpoints2 is not read.
     ''' </summary>
     Private Sub createFeetSpline(ByRef feetpoints1() As ClGearPoint, ByRef feetpoints2() As ClGearPoint)
-        Dim tmppoint As Object, counter As Object = Nothing, FUpoints(1) As Double, z As Short, l As Object, x As Double, cont As Boolean = False, feetPoint As ClGearPoint
+        Dim tmppoint As Object, lastX As Object = Nothing, FUpoints(1) As Double, z As Short, l As Object, lastY As Double, cont As Boolean = False, feetPoint As ClGearPoint
         l = UBound(feetpoints1)
         z = 0 'Spline-Fuss-wölbung
         'Spline Fuss
         For Each tmppoint In feetpoints1
             If z > 0 Then
-                ' counter and x hold the last kept point's x and y. A point closer than accuracy
+                ' lastX and lastY hold the last kept point's x and y. A point closer than accuracy
                 ' to it is dropped.
-                If Math.Sqrt((feetpoints1(l).x - counter) ^ 2 + (feetpoints1(l).y - x) ^ 2) < accuracy Then
+                If Math.Sqrt((feetpoints1(l).x - lastX) ^ 2 + (feetpoints1(l).y - lastY) ^ 2) < accuracy Then
                     cont = True
                 End If
                 ' Slot 0 is always kept, even when it lies within accuracy of the point before it.
@@ -1150,8 +1150,8 @@ Friend Class ClGear
                 End If
             End If
             If cont = False Then
-                counter = feetpoints1(l).x
-                x = feetpoints1(l).y
+                lastX = feetpoints1(l).x
+                lastY = feetpoints1(l).y
                 cont = False
                 ReDim Preserve feetpoints(z)
                 feetpoints(z) = feetpoints1(l)
@@ -1185,30 +1185,30 @@ Friend Class ClGear
     ''' over, since slots are read by a running index.
     ''' </summary>
     Private Sub createFlankSpline(ByRef flankpoints1() As ClGearPoint, ByRef flankpoints2() As ClGearPoint)
-        Dim tmppoint As Object, Punkte() As ClGearPoint = Nothing, FLpoints(1) As Double, cont As Boolean, z As Object, anzahl As Short, x As Double, counter As Object, prevPoint As ClGearPoint
-        counter = Nothing
+        Dim tmppoint As Object, Punkte() As ClGearPoint = Nothing, FLpoints(1) As Double, cont As Boolean, z As Object, anzahl As Short, lastY As Double, lastX As Object, flankPoint As ClGearPoint
+        lastX = Nothing
         z = UBound(flankpoints1)
         anzahl = 0
         'The First Flank Spline acc to FlankPoints (Sun-Planet)
         For Each tmppoint In flankpoints1
             cont = False
-            ' On the first pass counter is Nothing and counts as 0 in the arithmetic. The check
+            ' On the first pass lastX is Nothing and counts as 0 in the arithmetic. The check
             ' below keeps that first point anyway.
-            If Math.Sqrt((flankpoints1(z).x - counter) ^ 2 + (flankpoints1(z).y - x) ^ 2) < accuracy Then
+            If Math.Sqrt((flankpoints1(z).x - lastX) ^ 2 + (flankpoints1(z).y - lastY) ^ 2) < accuracy Then
                 cont = True
             End If
             If z = UBound(flankpoints1) Then
                 cont = False
             End If
             If cont = False Then
-                counter = flankpoints1(z).x
-                x = flankpoints1(z).y
-                prevPoint = New ClGearPoint
+                lastX = flankpoints1(z).x
+                lastY = flankpoints1(z).y
+                flankPoint = New ClGearPoint
                 ReDim Preserve Punkte(anzahl)
                 FLpoints(0) = flankpoints1(z).x
                 FLpoints(1) = flankpoints1(z).y
-                prevPoint.PointK = FLpoints.Clone
-                Punkte(anzahl) = prevPoint
+                flankPoint.PointK = FLpoints.Clone
+                Punkte(anzahl) = flankPoint
                 anzahl = anzahl + 1
             End If
             z = z - 1
@@ -1220,41 +1220,41 @@ Friend Class ClGear
         'Readingthe steps for the fist part of FlankSpline
         If Allgemeines.gear.tool_index = 2 Then
             If Not hasZPKA Then
-                prevPoint = New ClGearPoint
+                flankPoint = New ClGearPoint
                 ' Without extra points, the constructed involute's end and its mirror are the
-                ' junction points. counter and x then hold the mirrored end, so a first
+                ' junction points. lastX and lastY then hold the mirrored end, so a first
                 ' flankpoints2 point within accuracy of it is dropped.
                 FLpoints(0) = EndeKonstruierteEvolvente.x
                 FLpoints(1) = EndeKonstruierteEvolvente.y
-                prevPoint.PointK = FLpoints
-                FL1array = prevPoint
-                ' Reusing prevPoint is harmless, because the setter copies x and y into a new
+                flankPoint.PointK = FLpoints
+                FL1array = flankPoint
+                ' Reusing flankPoint is harmless, because the setter copies x and y into a new
                 ' point at the moment it is called.
                 FLpoints(0) = EndeKonstruierteEvolvente.x * -1
-                prevPoint.PointK = FLpoints
-                FL2array = prevPoint
-                counter = FL2array(UBound(FL2array)).x
-                x = FL2array(UBound(FL2array)).y
+                flankPoint.PointK = FLpoints
+                FL2array = flankPoint
+                lastX = FL2array(UBound(FL2array)).x
+                lastY = FL2array(UBound(FL2array)).y
             End If
         Else
             ' FL1 ends at the first root point and FL2 starts at the last, mirrored, root point,
             ' so both flanks meet the root curve.
             Me.FL1array = FUarray(0)
             Me.FL2array = FUarray(UBound(FUarray))
-            counter = FUarray(UBound(FUarray)).x
-            x = FUarray(UBound(FUarray)).y
+            lastX = FUarray(UBound(FUarray)).x
+            lastY = FUarray(UBound(FUarray)).y
         End If
 
         'Flangk-Points Moderation
         z = 0
         For Each tmppoint In flankpoints2
             cont = False
-            If Math.Sqrt((flankpoints2(z).x - counter) ^ 2 + (flankpoints2(z).y - x) ^ 2) < accuracy Then
+            If Math.Sqrt((flankpoints2(z).x - lastX) ^ 2 + (flankpoints2(z).y - lastY) ^ 2) < accuracy Then
                 cont = True
             End If
             If cont = False Then
-                counter = flankpoints2(z).x
-                x = flankpoints2(z).y
+                lastX = flankpoints2(z).x
+                lastY = flankpoints2(z).y
                 FL2array = tmppoint
             ElseIf z = UBound(flankpoints2) Then
                 FL2array(UBound(FL2array)).x = tmppoint.x
