@@ -199,8 +199,8 @@ Friend Class ClGear
         Dim newNode As Object, itemNode As XmlNode
         Dim Points(1) As Double, point1(1) As Double, point2() As Double = New Double(1) {}, hasEvolventenSolls As Boolean = False
         Dim Kopfgerade, Kopfabrundung, Kopffase, Protuberanzgerade, ZusatzPunkteKopfgerade As Object
-        Dim zahnkopfAbrundungNode2 As Object = Nothing, HilfslinieNode As Object = Nothing
-        Dim Haupt_Evolvente, RootRelief, TipRelief, zahnkopfAbrundungNode, ZusatzPunkteKopfabrundung, ZusatzPunkteKopffase As XmlNodeList
+        Dim KopfkantenerzeugerNode As Object = Nothing, HilfslinieNode As Object = Nothing
+        Dim Haupt_Evolvente, RootRelief, TipRelief, KopfkantenbruchNode, ZusatzPunkteKopfabrundung, ZusatzPunkteKopffase As XmlNodeList
         ' This local loop counter hides the field k, so the field has to be written as Me.k.
         Dim k As Short
         Dim messungsartID As Double
@@ -759,8 +759,8 @@ Friend Class ClGear
         RootRelief = Nothing
         Haupt_Evolvente = Nothing
         TipRelief = Nothing
-        zahnkopfAbrundungNode2 = Nothing
-        zahnkopfAbrundungNode = Nothing
+        KopfkantenerzeugerNode = Nothing
+        KopfkantenbruchNode = Nothing
         Kopffase = Nothing
         ZusatzPunkteKopfgerade = Nothing
         ZusatzPunkteKopffase = Nothing
@@ -797,10 +797,10 @@ Friend Class ClGear
                             TipRelief = objNode(k).ChildNodes(i).ChildNodes
                         End If
                         If (objNode(k).ChildNodes(i).Name = "Kopfkantenerzeuger") Then
-                            zahnkopfAbrundungNode2 = objNode(k).ChildNodes(i).ChildNodes
+                            KopfkantenerzeugerNode = objNode(k).ChildNodes(i).ChildNodes
                         End If
                         If (objNode(k).ChildNodes(i).Name = "Kopfkantenbruch") Then
-                            zahnkopfAbrundungNode = objNode(k).ChildNodes(i).ChildNodes
+                            KopfkantenbruchNode = objNode(k).ChildNodes(i).ChildNodes
                         End If
                         If (objNode(k).ChildNodes(i).Name = "PunktAmKopfkreis") Then
                             HilfslinieNode = objNode(k).ChildNodes(i).ChildNodes
@@ -1051,11 +1051,11 @@ Friend Class ClGear
                     k = k + 1
                 Next
             End If
-            If Not zahnkopfAbrundungNode2 Is Nothing Then
-                If zahnkopfAbrundungNode2.count > 0 Then
+            If Not KopfkantenerzeugerNode Is Nothing Then
+                If KopfkantenerzeugerNode.count > 0 Then
                     k = k - 1
                 End If
-                For Each newNode In zahnkopfAbrundungNode2
+                For Each newNode In KopfkantenerzeugerNode
                     Tmppoint = New ClGearPoint
                     NewKPoint = New ClGearPoint
                     ReDim Preserve FLpoints(k)
@@ -1071,10 +1071,10 @@ Friend Class ClGear
                 Next
             End If
             'Kopfkantenbruch
-            If Not zahnkopfAbrundungNode Is Nothing Then
+            If Not KopfkantenbruchNode Is Nothing Then
                 ' Tip edge break points form their own list, starting again at slot 0.
                 k = 0
-                For Each newNode In zahnkopfAbrundungNode
+                For Each newNode In KopfkantenbruchNode
                     Tmppoint = New ClGearPoint
                     NewKPoint = New ClGearPoint
                     ReDim Preserve KKpoints(k)
