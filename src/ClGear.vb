@@ -197,7 +197,7 @@ Friend Class ClGear
         Dim KKpoints() As ClGearPoint = Nothing, KKpoints2() As ClGearPoint = Nothing
         Dim Tmppoint, NewKPoint, zpkaPoint As ClGearPoint
         Dim newNode As Object, itemNode As XmlNode
-        Dim Points(1) As Double, point1(1) As Double, point2() As Double = New Double(1) {}, hasEvolventenSolls As Boolean = False
+        Dim Points(1) As Double, point1(1) As Double, hasEvolventenSolls As Boolean = False
         Dim Kopfgerade, Kopfabrundung, Kopffase, Protuberanzgerade, ZusatzPunkteKopfgerade As Object
         Dim KopfkantenerzeugerNode As Object = Nothing, HilfslinieNode As Object = Nothing
         Dim Haupt_Evolvente, RootRelief, TipRelief, KopfkantenbruchNode, ZusatzPunkteKopfabrundung, ZusatzPunkteKopffase As XmlNodeList
@@ -638,7 +638,7 @@ Friend Class ClGear
                 End If
                 ' The second designation replaces the first only for gear 1, and only when it is
                 ' not empty.
-                If pName2.Equals("") = False And gearnr = 1 Then
+                If Not pName2.Equals("") And gearnr = 1 Then
                     pName = pName2
                 End If
                 listOfNode = objNode(0).ChildNodes
@@ -975,9 +975,6 @@ Friend Class ClGear
                         k = k + 1
                     Next
                 End If
-
-                point2(0) = Points(0) * -1
-                point2(1) = Points(1)
             End If
 
             'Readingthe steps for the FlankSpline
