@@ -505,16 +505,16 @@ Friend Class ClGear
                         ' "---" when sMaterialType is missing.
                         If itemNode.Attributes.Count > 0 Then
                             For i As Integer = 0 To itemNode.Attributes.Count - 1
-                                Dim NodeValue As String = itemNode.Attributes.Item(i).Name
-                                If NodeValue = "name" Then
+                                Dim attributeName As String = itemNode.Attributes.Item(i).Name
+                                If attributeName = "name" Then
                                     material_name = XML.getAttrValue(objNode(k), "name")
-                                ElseIf NodeValue = "Hardness" Then
+                                ElseIf attributeName = "Hardness" Then
                                     Hardness = XML.getAttrValuedbl(objNode(k), "Hardness")
-                                ElseIf NodeValue = "HardnessUnit" Then
+                                ElseIf attributeName = "HardnessUnit" Then
                                     Hardness_Unit = XML.getAttrValue(objNode(k), "HardnessUnit")
-                                ElseIf NodeValue = "sDINTreatmentType" Then
+                                ElseIf attributeName = "sDINTreatmentType" Then
                                     DINTreatmentType = XML.getAttrValue(objNode(k), "sDINTreatmentType")
-                                ElseIf NodeValue = "sMaterialType" Then
+                                ElseIf attributeName = "sMaterialType" Then
                                     Me.material_type = XML.getAttrValue(objNode(k), "sMaterialType")
                                 End If
                             Next
@@ -537,12 +537,12 @@ Friend Class ClGear
                             itemNode = objNode(k)
                             If itemNode.Attributes.Count > 0 Then
                                 For i As Integer = 0 To itemNode.Attributes.Count - 1
-                                    Dim NodeValue As String = itemNode.Attributes.Item(i).Name
-                                    If NodeValue = "rho_F" Then
+                                    Dim attributeName As String = itemNode.Attributes.Item(i).Name
+                                    If attributeName = "rho_F" Then
                                         rho_F = XML.getAttrValuedbl(objNode(k), "rho_F")
-                                    ElseIf NodeValue = "rauhtiefeFlanke" Then
+                                    ElseIf attributeName = "rauhtiefeFlanke" Then
                                         rauhtiefeFlanke = XML.getAttrValuedbl(objNode(k), "rauhtiefeFlanke")
-                                    ElseIf NodeValue = "rauhtiefeFuss" Then
+                                    ElseIf attributeName = "rauhtiefeFuss" Then
                                         rauhtiefeFuss = XML.getAttrValuedbl(objNode(k), "rauhtiefeFuss")
                                     End If
                                 Next
