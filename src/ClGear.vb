@@ -1275,11 +1275,11 @@ Friend Class ClGear
             ' This counter exists once per instance and is never reset. A second SetData on the
             ' same ClGear appends to the old points, and FL1length counts them all.
             Static z As Object
-            Dim check() As Double, tpoint As ClGearPoint = New ClGearPoint
-            check = New Double(1) {}
-            check(0) = Value.x
-            check(1) = Value.y
-            tpoint.PointK = check.Clone
+            Dim coords() As Double, tpoint As ClGearPoint = New ClGearPoint
+            coords = New Double(1) {}
+            coords(0) = Value.x
+            coords(1) = Value.y
+            tpoint.PointK = coords.Clone
             ReDim Preserve intFL1array(z)
             intFL1array(z) = tpoint
             z = z + 1
@@ -1299,11 +1299,11 @@ Friend Class ClGear
         End Get
         Set(ByVal Value As Object)
             Static z As Object
-            Dim check() As Double, tpoint As ClGearPoint = New ClGearPoint
-            check = New Double(1) {}
-            check(0) = Value.x
-            check(1) = Value.y
-            tpoint.PointK = check.Clone
+            Dim coords() As Double, tpoint As ClGearPoint = New ClGearPoint
+            coords = New Double(1) {}
+            coords(0) = Value.x
+            coords(1) = Value.y
+            tpoint.PointK = coords.Clone
             ReDim Preserve intFL2array(z)
             intFL2array(z) = tpoint
             z = z + 1
@@ -1322,11 +1322,11 @@ Friend Class ClGear
         End Get
         Set(ByVal Value As Object)
             Static z As Object
-            Dim check() As Double, tpoint As ClGearPoint = New ClGearPoint
-            check = New Double(1) {}
-            check(0) = Value.x
-            check(1) = Value.y
-            tpoint.PointK = check.Clone
+            Dim coords() As Double, tpoint As ClGearPoint = New ClGearPoint
+            coords = New Double(1) {}
+            coords(0) = Value.x
+            coords(1) = Value.y
+            tpoint.PointK = coords.Clone
             ReDim Preserve intFUarray(z)
             intFUarray(z) = tpoint
             z = z + 1
@@ -1347,11 +1347,11 @@ Friend Class ClGear
         End Get
         Set(ByVal Value As Object)
             Static z As Object
-            Dim check() As Double, tpoint As ClGearPoint = New ClGearPoint
-            check = New Double(1) {}
-            check(0) = Value.x
-            check(1) = Value.y
-            tpoint.PointK = check.Clone
+            Dim coords() As Double, tpoint As ClGearPoint = New ClGearPoint
+            coords = New Double(1) {}
+            coords(0) = Value.x
+            coords(1) = Value.y
+            tpoint.PointK = coords.Clone
             ReDim Preserve intKK1array(z)
             intKK1array(z) = tpoint
             z = z + 1
@@ -1368,11 +1368,11 @@ Friend Class ClGear
         End Get
         Set(ByVal Value As Object)
             Static z As Object
-            Dim check() As Double, tpoint As ClGearPoint = New ClGearPoint
-            check = New Double(1) {}
-            check(0) = Value.x
-            check(1) = Value.y
-            tpoint.PointK = check.Clone
+            Dim coords() As Double, tpoint As ClGearPoint = New ClGearPoint
+            coords = New Double(1) {}
+            coords(0) = Value.x
+            coords(1) = Value.y
+            tpoint.PointK = coords.Clone
             ReDim Preserve intKK2array(z)
             intKK2array(z) = tpoint
             z = z + 1
