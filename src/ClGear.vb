@@ -197,10 +197,10 @@ Friend Class ClGear
         Dim KKpoints() As ClGearPoint = Nothing, KKpoints2() As ClGearPoint = Nothing
         Dim Tmppoint, NewKPoint, zpkaPoint As ClGearPoint
         Dim newNode As Object, itemNode As XmlNode
-        Dim Points(1) As Double, point1(1) As Double, point2() As Double = New Double(1) {}, hasEvolventenSolls As Boolean = False
+        Dim Points(1) As Double, point1(1) As Double, hasEvolventenSolls As Boolean = False
         Dim Kopfgerade, Kopfabrundung, Kopffase, Protuberanzgerade, ZusatzPunkteKopfgerade As Object
-        Dim zahnkopfAbrundungNode2 As Object = Nothing, HilfslinieNode As Object = Nothing
-        Dim Haupt_Evolvente, RootRelief, TipRelief, zahnkopfAbrundungNode, ZusatzPunkteKopfabrundung, ZusatzPunkteKopffase As XmlNodeList
+        Dim KopfkantenerzeugerNode As Object = Nothing, HilfslinieNode As Object = Nothing
+        Dim Haupt_Evolvente, RootRelief, TipRelief, KopfkantenbruchNode, ZusatzPunkteKopfabrundung, ZusatzPunkteKopffase As XmlNodeList
         ' This local loop counter hides the field k, so the field has to be written as Me.k.
         Dim k As Short
         Dim messungsartID As Double
@@ -505,16 +505,16 @@ Friend Class ClGear
                         ' "---" when sMaterialType is missing.
                         If itemNode.Attributes.Count > 0 Then
                             For i As Integer = 0 To itemNode.Attributes.Count - 1
-                                Dim NodeValue As String = itemNode.Attributes.Item(i).Name
-                                If NodeValue = "name" Then
+                                Dim attributeName As String = itemNode.Attributes.Item(i).Name
+                                If attributeName = "name" Then
                                     material_name = XML.getAttrValue(objNode(k), "name")
-                                ElseIf NodeValue = "Hardness" Then
+                                ElseIf attributeName = "Hardness" Then
                                     Hardness = XML.getAttrValuedbl(objNode(k), "Hardness")
-                                ElseIf NodeValue = "HardnessUnit" Then
+                                ElseIf attributeName = "HardnessUnit" Then
                                     Hardness_Unit = XML.getAttrValue(objNode(k), "HardnessUnit")
-                                ElseIf NodeValue = "sDINTreatmentType" Then
+                                ElseIf attributeName = "sDINTreatmentType" Then
                                     DINTreatmentType = XML.getAttrValue(objNode(k), "sDINTreatmentType")
-                                ElseIf NodeValue = "sMaterialType" Then
+                                ElseIf attributeName = "sMaterialType" Then
                                     Me.material_type = XML.getAttrValue(objNode(k), "sMaterialType")
                                 End If
                             Next
@@ -537,12 +537,12 @@ Friend Class ClGear
                             itemNode = objNode(k)
                             If itemNode.Attributes.Count > 0 Then
                                 For i As Integer = 0 To itemNode.Attributes.Count - 1
-                                    Dim NodeValue As String = itemNode.Attributes.Item(i).Name
-                                    If NodeValue = "rho_F" Then
+                                    Dim attributeName As String = itemNode.Attributes.Item(i).Name
+                                    If attributeName = "rho_F" Then
                                         rho_F = XML.getAttrValuedbl(objNode(k), "rho_F")
-                                    ElseIf NodeValue = "rauhtiefeFlanke" Then
+                                    ElseIf attributeName = "rauhtiefeFlanke" Then
                                         rauhtiefeFlanke = XML.getAttrValuedbl(objNode(k), "rauhtiefeFlanke")
-                                    ElseIf NodeValue = "rauhtiefeFuss" Then
+                                    ElseIf attributeName = "rauhtiefeFuss" Then
                                         rauhtiefeFuss = XML.getAttrValuedbl(objNode(k), "rauhtiefeFuss")
                                     End If
                                 Next
@@ -638,7 +638,7 @@ Friend Class ClGear
                 End If
                 ' The second designation replaces the first only for gear 1, and only when it is
                 ' not empty.
-                If pName2.Equals("") = False And gearnr = 1 Then
+                If Not pName2.Equals("") And gearnr = 1 Then
                     pName = pName2
                 End If
                 listOfNode = objNode(0).ChildNodes
@@ -759,8 +759,8 @@ Friend Class ClGear
         RootRelief = Nothing
         Haupt_Evolvente = Nothing
         TipRelief = Nothing
-        zahnkopfAbrundungNode2 = Nothing
-        zahnkopfAbrundungNode = Nothing
+        KopfkantenerzeugerNode = Nothing
+        KopfkantenbruchNode = Nothing
         Kopffase = Nothing
         ZusatzPunkteKopfgerade = Nothing
         ZusatzPunkteKopffase = Nothing
@@ -797,10 +797,10 @@ Friend Class ClGear
                             TipRelief = objNode(k).ChildNodes(i).ChildNodes
                         End If
                         If (objNode(k).ChildNodes(i).Name = "Kopfkantenerzeuger") Then
-                            zahnkopfAbrundungNode2 = objNode(k).ChildNodes(i).ChildNodes
+                            KopfkantenerzeugerNode = objNode(k).ChildNodes(i).ChildNodes
                         End If
                         If (objNode(k).ChildNodes(i).Name = "Kopfkantenbruch") Then
-                            zahnkopfAbrundungNode = objNode(k).ChildNodes(i).ChildNodes
+                            KopfkantenbruchNode = objNode(k).ChildNodes(i).ChildNodes
                         End If
                         If (objNode(k).ChildNodes(i).Name = "PunktAmKopfkreis") Then
                             HilfslinieNode = objNode(k).ChildNodes(i).ChildNodes
@@ -975,9 +975,6 @@ Friend Class ClGear
                         k = k + 1
                     Next
                 End If
-
-                point2(0) = Points(0) * -1
-                point2(1) = Points(1)
             End If
 
             'Readingthe steps for the FlankSpline
@@ -1051,11 +1048,11 @@ Friend Class ClGear
                     k = k + 1
                 Next
             End If
-            If Not zahnkopfAbrundungNode2 Is Nothing Then
-                If zahnkopfAbrundungNode2.count > 0 Then
+            If Not KopfkantenerzeugerNode Is Nothing Then
+                If KopfkantenerzeugerNode.count > 0 Then
                     k = k - 1
                 End If
-                For Each newNode In zahnkopfAbrundungNode2
+                For Each newNode In KopfkantenerzeugerNode
                     Tmppoint = New ClGearPoint
                     NewKPoint = New ClGearPoint
                     ReDim Preserve FLpoints(k)
@@ -1071,10 +1068,10 @@ Friend Class ClGear
                 Next
             End If
             'Kopfkantenbruch
-            If Not zahnkopfAbrundungNode Is Nothing Then
+            If Not KopfkantenbruchNode Is Nothing Then
                 ' Tip edge break points form their own list, starting again at slot 0.
                 k = 0
-                For Each newNode In zahnkopfAbrundungNode
+                For Each newNode In KopfkantenbruchNode
                     Tmppoint = New ClGearPoint
                     NewKPoint = New ClGearPoint
                     ReDim Preserve KKpoints(k)
@@ -1133,15 +1130,15 @@ Friend Class ClGear
     ''' mirrored points. feetpoints2 is not read.
     ''' </summary>
     Private Sub createFeetSpline(ByRef feetpoints1() As ClGearPoint, ByRef feetpoints2() As ClGearPoint)
-        Dim tmppoint As Object, counter As Object = Nothing, FUpoints(1) As Double, z As Short, l As Object, x As Double, cont As Boolean = False, feetPoint As ClGearPoint
+        Dim tmppoint As Object, lastX As Object = Nothing, FUpoints(1) As Double, z As Short, l As Object, lastY As Double, cont As Boolean = False, feetPoint As ClGearPoint
         l = UBound(feetpoints1)
         z = 0 'Spline-Fuss-wölbung
         'Spline Fuss
         For Each tmppoint In feetpoints1
             If z > 0 Then
-                ' counter and x hold the last kept point's x and y. A point closer than accuracy
+                ' lastX and lastY hold the last kept point's x and y. A point closer than accuracy
                 ' to it is dropped.
-                If Math.Sqrt((feetpoints1(l).x - counter) ^ 2 + (feetpoints1(l).y - x) ^ 2) < accuracy Then
+                If Math.Sqrt((feetpoints1(l).x - lastX) ^ 2 + (feetpoints1(l).y - lastY) ^ 2) < accuracy Then
                     cont = True
                 End If
                 ' Slot 0 is always kept, even when it lies within accuracy of the point before it.
@@ -1150,8 +1147,8 @@ Friend Class ClGear
                 End If
             End If
             If cont = False Then
-                counter = feetpoints1(l).x
-                x = feetpoints1(l).y
+                lastX = feetpoints1(l).x
+                lastY = feetpoints1(l).y
                 cont = False
                 ReDim Preserve feetpoints(z)
                 feetpoints(z) = feetpoints1(l)
@@ -1185,30 +1182,30 @@ Friend Class ClGear
     ''' over, since slots are read by a running index.
     ''' </summary>
     Private Sub createFlankSpline(ByRef flankpoints1() As ClGearPoint, ByRef flankpoints2() As ClGearPoint)
-        Dim tmppoint As Object, Punkte() As ClGearPoint = Nothing, FLpoints(1) As Double, cont As Boolean, z As Object, anzahl As Short, x As Double, counter As Object, prevPoint As ClGearPoint
-        counter = Nothing
+        Dim tmppoint As Object, Punkte() As ClGearPoint = Nothing, FLpoints(1) As Double, cont As Boolean, z As Object, anzahl As Short, lastY As Double, lastX As Object, flankPoint As ClGearPoint
+        lastX = Nothing
         z = UBound(flankpoints1)
         anzahl = 0
         'The First Flank Spline acc to FlankPoints (Sun-Planet)
         For Each tmppoint In flankpoints1
             cont = False
-            ' On the first pass counter is Nothing and counts as 0 in the arithmetic. The check
+            ' On the first pass lastX is Nothing and counts as 0 in the arithmetic. The check
             ' below keeps that first point anyway.
-            If Math.Sqrt((flankpoints1(z).x - counter) ^ 2 + (flankpoints1(z).y - x) ^ 2) < accuracy Then
+            If Math.Sqrt((flankpoints1(z).x - lastX) ^ 2 + (flankpoints1(z).y - lastY) ^ 2) < accuracy Then
                 cont = True
             End If
             If z = UBound(flankpoints1) Then
                 cont = False
             End If
             If cont = False Then
-                counter = flankpoints1(z).x
-                x = flankpoints1(z).y
-                prevPoint = New ClGearPoint
+                lastX = flankpoints1(z).x
+                lastY = flankpoints1(z).y
+                flankPoint = New ClGearPoint
                 ReDim Preserve Punkte(anzahl)
                 FLpoints(0) = flankpoints1(z).x
                 FLpoints(1) = flankpoints1(z).y
-                prevPoint.PointK = FLpoints.Clone
-                Punkte(anzahl) = prevPoint
+                flankPoint.PointK = FLpoints.Clone
+                Punkte(anzahl) = flankPoint
                 anzahl = anzahl + 1
             End If
             z = z - 1
@@ -1220,41 +1217,41 @@ Friend Class ClGear
         'Readingthe steps for the fist part of FlankSpline
         If Allgemeines.gear.tool_index = 2 Then
             If Not hasZPKA Then
-                prevPoint = New ClGearPoint
+                flankPoint = New ClGearPoint
                 ' Without extra points, the constructed involute's end and its mirror are the
-                ' junction points. counter and x then hold the mirrored end, so a first
+                ' junction points. lastX and lastY then hold the mirrored end, so a first
                 ' flankpoints2 point within accuracy of it is dropped.
                 FLpoints(0) = EndeKonstruierteEvolvente.x
                 FLpoints(1) = EndeKonstruierteEvolvente.y
-                prevPoint.PointK = FLpoints
-                FL1array = prevPoint
-                ' Reusing prevPoint is harmless, because the setter copies x and y into a new
+                flankPoint.PointK = FLpoints
+                FL1array = flankPoint
+                ' Reusing flankPoint is harmless, because the setter copies x and y into a new
                 ' point at the moment it is called.
                 FLpoints(0) = EndeKonstruierteEvolvente.x * -1
-                prevPoint.PointK = FLpoints
-                FL2array = prevPoint
-                counter = FL2array(UBound(FL2array)).x
-                x = FL2array(UBound(FL2array)).y
+                flankPoint.PointK = FLpoints
+                FL2array = flankPoint
+                lastX = FL2array(UBound(FL2array)).x
+                lastY = FL2array(UBound(FL2array)).y
             End If
         Else
             ' FL1 ends at the first root point and FL2 starts at the last, mirrored, root point,
             ' so both flanks meet the root curve.
             Me.FL1array = FUarray(0)
             Me.FL2array = FUarray(UBound(FUarray))
-            counter = FUarray(UBound(FUarray)).x
-            x = FUarray(UBound(FUarray)).y
+            lastX = FUarray(UBound(FUarray)).x
+            lastY = FUarray(UBound(FUarray)).y
         End If
 
         'Flangk-Points Moderation
         z = 0
         For Each tmppoint In flankpoints2
             cont = False
-            If Math.Sqrt((flankpoints2(z).x - counter) ^ 2 + (flankpoints2(z).y - x) ^ 2) < accuracy Then
+            If Math.Sqrt((flankpoints2(z).x - lastX) ^ 2 + (flankpoints2(z).y - lastY) ^ 2) < accuracy Then
                 cont = True
             End If
             If cont = False Then
-                counter = flankpoints2(z).x
-                x = flankpoints2(z).y
+                lastX = flankpoints2(z).x
+                lastY = flankpoints2(z).y
                 FL2array = tmppoint
             ElseIf z = UBound(flankpoints2) Then
                 FL2array(UBound(FL2array)).x = tmppoint.x
@@ -1278,11 +1275,11 @@ Friend Class ClGear
             ' This counter exists once per instance and is never reset. A second SetData on the
             ' same ClGear appends to the old points, and FL1length counts them all.
             Static z As Object
-            Dim check() As Double, tpoint As ClGearPoint = New ClGearPoint
-            check = New Double(1) {}
-            check(0) = Value.x
-            check(1) = Value.y
-            tpoint.PointK = check.Clone
+            Dim coords() As Double, tpoint As ClGearPoint = New ClGearPoint
+            coords = New Double(1) {}
+            coords(0) = Value.x
+            coords(1) = Value.y
+            tpoint.PointK = coords.Clone
             ReDim Preserve intFL1array(z)
             intFL1array(z) = tpoint
             z = z + 1
@@ -1302,11 +1299,11 @@ Friend Class ClGear
         End Get
         Set(ByVal Value As Object)
             Static z As Object
-            Dim check() As Double, tpoint As ClGearPoint = New ClGearPoint
-            check = New Double(1) {}
-            check(0) = Value.x
-            check(1) = Value.y
-            tpoint.PointK = check.Clone
+            Dim coords() As Double, tpoint As ClGearPoint = New ClGearPoint
+            coords = New Double(1) {}
+            coords(0) = Value.x
+            coords(1) = Value.y
+            tpoint.PointK = coords.Clone
             ReDim Preserve intFL2array(z)
             intFL2array(z) = tpoint
             z = z + 1
@@ -1325,11 +1322,11 @@ Friend Class ClGear
         End Get
         Set(ByVal Value As Object)
             Static z As Object
-            Dim check() As Double, tpoint As ClGearPoint = New ClGearPoint
-            check = New Double(1) {}
-            check(0) = Value.x
-            check(1) = Value.y
-            tpoint.PointK = check.Clone
+            Dim coords() As Double, tpoint As ClGearPoint = New ClGearPoint
+            coords = New Double(1) {}
+            coords(0) = Value.x
+            coords(1) = Value.y
+            tpoint.PointK = coords.Clone
             ReDim Preserve intFUarray(z)
             intFUarray(z) = tpoint
             z = z + 1
@@ -1350,11 +1347,11 @@ Friend Class ClGear
         End Get
         Set(ByVal Value As Object)
             Static z As Object
-            Dim check() As Double, tpoint As ClGearPoint = New ClGearPoint
-            check = New Double(1) {}
-            check(0) = Value.x
-            check(1) = Value.y
-            tpoint.PointK = check.Clone
+            Dim coords() As Double, tpoint As ClGearPoint = New ClGearPoint
+            coords = New Double(1) {}
+            coords(0) = Value.x
+            coords(1) = Value.y
+            tpoint.PointK = coords.Clone
             ReDim Preserve intKK1array(z)
             intKK1array(z) = tpoint
             z = z + 1
@@ -1371,11 +1368,11 @@ Friend Class ClGear
         End Get
         Set(ByVal Value As Object)
             Static z As Object
-            Dim check() As Double, tpoint As ClGearPoint = New ClGearPoint
-            check = New Double(1) {}
-            check(0) = Value.x
-            check(1) = Value.y
-            tpoint.PointK = check.Clone
+            Dim coords() As Double, tpoint As ClGearPoint = New ClGearPoint
+            coords = New Double(1) {}
+            coords(0) = Value.x
+            coords(1) = Value.y
+            tpoint.PointK = coords.Clone
             ReDim Preserve intKK2array(z)
             intKK2array(z) = tpoint
             z = z + 1
