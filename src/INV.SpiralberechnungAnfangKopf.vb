@@ -11,7 +11,7 @@ Module INV
 		Dim datenZaehler As Short
 		Dim zustellung As Double
 		Dim hubab As Boolean
-		Dim i As Double
+		Dim winkelGrad As Double
 		Dim schritte As Double
 		Dim extTeilung As Double
 		Dim sprung As Double
@@ -31,10 +31,10 @@ Module INV
 		If breite > 0 Then
 			If auslauf > 0 Then
 				sprung = (fraeserRadius + auslauf) / helPitch
-				i = 0
+				winkelGrad = 0
 				schritte = 2 * sprung
-				' delta always works out to helPitch / 2, whatever the radius and run-out. So i =
-				' n / (5 * helPitch), each point advances 0.1 along the axis, and i * PI completes
+				' delta always works out to helPitch / 2, whatever the radius and run-out. So winkelGrad =
+				' n / (5 * helPitch), each point advances 0.1 along the axis, and winkelGrad * PI completes
 				' one revolution per pitch. Example: helPitch 10, n = 50 gives axial 5.0 and angle
 				' PI.
 				delta = (fraeserRadius + auslauf) / schritte
@@ -52,54 +52,54 @@ Module INV
 				
 				If hubab = True Then
 					For datenZaehler = 0 To auslaufPunkte - 1 Step 1
-						i = (1 / delta * datenZaehler) / 10
+						winkelGrad = (1 / delta * datenZaehler) / 10
 						' The axial coordinate is n / 10 * richtung, so richtung = -1 builds the
 						' path toward the negative axis.
-						pfadArray(datenZaehler, richtungsArray(0)) = delta * i * richtung
-						pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(i * Math.PI)
-						pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+						pfadArray(datenZaehler, richtungsArray(0)) = delta * winkelGrad * richtung
+						pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+						pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 					Next 
 					' This point lands exactly at axial auslauf even when auslauf is off the 0.1
 					' grid; it takes index auslaufPunkte in place of a grid point.
-					i = (1 / delta) * auslauf
-					pfadArray(auslaufPunkte, richtungsArray(0)) = delta * i * richtung
-					pfadArray(auslaufPunkte, richtungsArray(1)) = radius * Math.Sin(i * Math.PI)
-					pfadArray(auslaufPunkte, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+					winkelGrad = (1 / delta) * auslauf
+					pfadArray(auslaufPunkte, richtungsArray(0)) = delta * winkelGrad * richtung
+					pfadArray(auslaufPunkte, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+					pfadArray(auslaufPunkte, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 					For datenZaehler = auslaufPunkte + 1 To pfadLaenge - 2 Step 1
-						i = (1 / delta * datenZaehler) / 10
-						pfadArray(datenZaehler, richtungsArray(0)) = delta * i * richtung
-						pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(i * Math.PI)
-						pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+						winkelGrad = (1 / delta * datenZaehler) / 10
+						pfadArray(datenZaehler, richtungsArray(0)) = delta * winkelGrad * richtung
+						pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+						pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 					Next 
 					' The last point lands exactly at auslauf + fraeserRadius, so the path ends at
 					' the full length and not at the last grid step.
-					i = (1 / delta * (auslauf + fraeserRadius))
-					pfadArray(pfadLaenge - 1, richtungsArray(0)) = delta * i * richtung
-					pfadArray(pfadLaenge - 1, richtungsArray(1)) = radius * Math.Sin(i * Math.PI)
-					pfadArray(pfadLaenge - 1, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+					winkelGrad = (1 / delta * (auslauf + fraeserRadius))
+					pfadArray(pfadLaenge - 1, richtungsArray(0)) = delta * winkelGrad * richtung
+					pfadArray(pfadLaenge - 1, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+					pfadArray(pfadLaenge - 1, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 				Else
 					For datenZaehler = 0 To auslaufPunkte - 1 Step 1
-						i = (1 / delta * datenZaehler) / 10
-						pfadArray(datenZaehler, richtungsArray(0)) = delta * i * richtung
+						winkelGrad = (1 / delta * datenZaehler) / 10
+						pfadArray(datenZaehler, richtungsArray(0)) = delta * winkelGrad * richtung
 						' The negated sine mirrors the helix for the opposite winding sense; the
 						' cosine column is unchanged.
-						pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(i * Math.PI) * (-1)
-						pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+						pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * (-1)
+						pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 					Next 
-					i = (1 / delta) * auslauf
-					pfadArray(auslaufPunkte, richtungsArray(0)) = delta * i * richtung
-					pfadArray(auslaufPunkte, richtungsArray(1)) = radius * Math.Sin(i * Math.PI) * (-1)
-					pfadArray(auslaufPunkte, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+					winkelGrad = (1 / delta) * auslauf
+					pfadArray(auslaufPunkte, richtungsArray(0)) = delta * winkelGrad * richtung
+					pfadArray(auslaufPunkte, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * (-1)
+					pfadArray(auslaufPunkte, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 					For datenZaehler = auslaufPunkte + 1 To pfadLaenge - 2 Step 1
-						i = (1 / delta * datenZaehler) / 10
-						pfadArray(datenZaehler, richtungsArray(0)) = delta * i * richtung
-						pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(i * Math.PI) * (-1)
-						pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+						winkelGrad = (1 / delta * datenZaehler) / 10
+						pfadArray(datenZaehler, richtungsArray(0)) = delta * winkelGrad * richtung
+						pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * (-1)
+						pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 					Next 
-					i = (1 / delta * (auslauf + fraeserRadius))
-					pfadArray(pfadLaenge - 1, richtungsArray(0)) = delta * i * richtung
-					pfadArray(pfadLaenge - 1, richtungsArray(1)) = radius * Math.Sin(i * Math.PI) * (-1)
-					pfadArray(pfadLaenge - 1, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+					winkelGrad = (1 / delta * (auslauf + fraeserRadius))
+					pfadArray(pfadLaenge - 1, richtungsArray(0)) = delta * winkelGrad * richtung
+					pfadArray(pfadLaenge - 1, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * (-1)
+					pfadArray(pfadLaenge - 1, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 				End If
 				
 				' Turns each (Y, Z) pair a quarter turn: at PI / 2 it becomes (Z, -Y), at 1.5 * PI
@@ -230,7 +230,7 @@ Module INV
 				' Any auslauf of zero or below is ignored here; the path covers only fraeserRadius
 				' and the infeed starts at index 0.
 				sprung = fraeserRadius / helPitch
-				i = 0
+				winkelGrad = 0
 				schritte = 2 * sprung
 				delta = (fraeserRadius) / schritte
 				
@@ -241,28 +241,28 @@ Module INV
 				
 				If hubab = True Then
 					For datenZaehler = 0 To pfadLaenge - 2 Step 1
-						i = (1 / delta * datenZaehler) / 10
-						pfadArray(datenZaehler, richtungsArray(0)) = delta * i * richtung
-						pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(i * Math.PI)
-						pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+						winkelGrad = (1 / delta * datenZaehler) / 10
+						pfadArray(datenZaehler, richtungsArray(0)) = delta * winkelGrad * richtung
+						pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+						pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 					Next 
 					' The last point lands exactly at axial fraeserRadius, off the grid when the
 					' radius is not a multiple of 0.1.
-					i = (1 / delta) * fraeserRadius
-					pfadArray(pfadLaenge - 1, richtungsArray(0)) = delta * i * richtung
-					pfadArray(pfadLaenge - 1, richtungsArray(1)) = radius * Math.Sin(i * Math.PI)
-					pfadArray(pfadLaenge - 1, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+					winkelGrad = (1 / delta) * fraeserRadius
+					pfadArray(pfadLaenge - 1, richtungsArray(0)) = delta * winkelGrad * richtung
+					pfadArray(pfadLaenge - 1, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+					pfadArray(pfadLaenge - 1, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 				Else
 					For datenZaehler = 0 To pfadLaenge - 2 Step 1
-						i = (1 / delta * datenZaehler) / 10
-						pfadArray(datenZaehler, richtungsArray(0)) = delta * i * richtung
-						pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(i * Math.PI) * (-1)
-						pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+						winkelGrad = (1 / delta * datenZaehler) / 10
+						pfadArray(datenZaehler, richtungsArray(0)) = delta * winkelGrad * richtung
+						pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * (-1)
+						pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 					Next 
-					i = (1 / delta) * fraeserRadius
-					pfadArray(pfadLaenge - 1, richtungsArray(0)) = delta * i * richtung
-					pfadArray(pfadLaenge - 1, richtungsArray(1)) = radius * Math.Sin(i * Math.PI) * (-1)
-					pfadArray(pfadLaenge - 1, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+					winkelGrad = (1 / delta) * fraeserRadius
+					pfadArray(pfadLaenge - 1, richtungsArray(0)) = delta * winkelGrad * richtung
+					pfadArray(pfadLaenge - 1, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * (-1)
+					pfadArray(pfadLaenge - 1, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 				End If
 				
 				If richtungsArray(0) = 0 Then
@@ -374,7 +374,7 @@ Module INV
 			' Without a positive width there is no infeed; only the run-out helix is built and
 			' rotated. auslauf must be positive here, since zero gives delta = 0 / 0.
 			sprung = auslauf / helPitch
-			i = 0
+			winkelGrad = 0
 			schritte = 2 * sprung
 			delta = (auslauf) / schritte
 			
@@ -383,26 +383,26 @@ Module INV
 			
 			If hubab = True Then
 				For datenZaehler = 0 To pfadLaenge - 2 Step 1
-					i = (1 / delta * datenZaehler) / 10
-					pfadArray(datenZaehler, richtungsArray(0)) = delta * i * richtung
-					pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(i * Math.PI)
-					pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+					winkelGrad = (1 / delta * datenZaehler) / 10
+					pfadArray(datenZaehler, richtungsArray(0)) = delta * winkelGrad * richtung
+					pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+					pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 				Next 
-				i = (1 / delta) * auslauf
-				pfadArray(pfadLaenge - 1, richtungsArray(0)) = delta * i * richtung
-				pfadArray(pfadLaenge - 1, richtungsArray(1)) = radius * Math.Sin(i * Math.PI)
-				pfadArray(pfadLaenge - 1, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+				winkelGrad = (1 / delta) * auslauf
+				pfadArray(pfadLaenge - 1, richtungsArray(0)) = delta * winkelGrad * richtung
+				pfadArray(pfadLaenge - 1, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+				pfadArray(pfadLaenge - 1, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 			Else
 				For datenZaehler = 0 To pfadLaenge - 1 Step 1
-					i = (1 / delta * datenZaehler) / 10
-					pfadArray(datenZaehler, richtungsArray(0)) = delta * i * richtung
-					pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(i * Math.PI) * (-1)
-					pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+					winkelGrad = (1 / delta * datenZaehler) / 10
+					pfadArray(datenZaehler, richtungsArray(0)) = delta * winkelGrad * richtung
+					pfadArray(datenZaehler, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * (-1)
+					pfadArray(datenZaehler, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 				Next 
-				i = (1 / delta) * auslauf
-				pfadArray(pfadLaenge - 1, richtungsArray(0)) = delta * i * richtung
-				pfadArray(pfadLaenge - 1, richtungsArray(1)) = radius * Math.Sin(i * Math.PI) * (-1)
-				pfadArray(pfadLaenge - 1, richtungsArray(2)) = radius * Math.Cos(i * Math.PI)
+				winkelGrad = (1 / delta) * auslauf
+				pfadArray(pfadLaenge - 1, richtungsArray(0)) = delta * winkelGrad * richtung
+				pfadArray(pfadLaenge - 1, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * (-1)
+				pfadArray(pfadLaenge - 1, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 			End If
 			
 			If richtungsArray(0) = 0 Then

@@ -14,7 +14,7 @@ Partial Module INV
         Dim leftright As Boolean
         Dim arrayLength As Integer
         Dim inkrement As Double
-        Dim zaehler As Double
+        Dim winkelGrad As Double
         Dim sKorrektur As Double
         Dim umdrehungen As Double
         Dim breiteKorrektur As Double
@@ -41,10 +41,10 @@ Partial Module INV
             'Calculation correction
             '//////////////////////////////////////////////////////////
             umdrehungen = ((breite + ZahnBreite) / helPitch)
-            zaehler = 0
+            winkelGrad = 0
             inkrement = 2 * umdrehungen
-            ' sKorrektur always reduces to helPitch / 2, so zaehler * PI = 2 * PI * z / helPitch, one
-            ' full turn per pitch. With helPitch 20 and z = 5: zaehler = 0.5, which is 90 degrees.
+            ' sKorrektur always reduces to helPitch / 2, so winkelGrad * PI = 2 * PI * z / helPitch, one
+            ' full turn per pitch. With helPitch 20 and z = 5: winkelGrad = 0.5, which is 90 degrees.
             ' helPitch and the total length must both be nonzero, or sKorrektur is not a finite
             ' number.
             sKorrektur = (breite + ZahnBreite) / inkrement
@@ -70,55 +70,55 @@ Partial Module INV
             If leftright = True Then
                 'Tool path in left section 
                 For p = 0 To Zahnbreiteint - 1
-                    zaehler = 1 / sKorrektur * p / 10
-                    pfadArray(p, richtungsArray(0)) = sKorrektur * zaehler * richtung
-                    pfadArray(p, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI) * -1
-                    pfadArray(p, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
+                    winkelGrad = 1 / sKorrektur * p / 10
+                    pfadArray(p, richtungsArray(0)) = sKorrektur * winkelGrad * richtung
+                    pfadArray(p, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * -1
+                    pfadArray(p, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
                 Next
-                zaehler = 1 / sKorrektur * ZahnBreite
-                pfadArray(Zahnbreiteint, richtungsArray(0)) = sKorrektur * zaehler * richtung
-                pfadArray(Zahnbreiteint, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI) * -1
-                pfadArray(Zahnbreiteint, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
+                winkelGrad = 1 / sKorrektur * ZahnBreite
+                pfadArray(Zahnbreiteint, richtungsArray(0)) = sKorrektur * winkelGrad * richtung
+                pfadArray(Zahnbreiteint, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * -1
+                pfadArray(Zahnbreiteint, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
                 'Tool path in middle section
                 For p = Zahnbreiteint + 1 To arrayLength - 2
-                    zaehler = 1 / sKorrektur * p / 10
-                    pfadArray(p, richtungsArray(0)) = sKorrektur * zaehler * richtung
-                    pfadArray(p, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI) * -1
-                    pfadArray(p, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
+                    winkelGrad = 1 / sKorrektur * p / 10
+                    pfadArray(p, richtungsArray(0)) = sKorrektur * winkelGrad * richtung
+                    pfadArray(p, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * -1
+                    pfadArray(p, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
                 Next
 
                 'Tool path in last section
-                zaehler = 1 / sKorrektur * (ZahnBreite + breite)
+                winkelGrad = 1 / sKorrektur * (ZahnBreite + breite)
                 ' The last row is set to the exact total length. Because of the rounding, its gap
                 ' to the previous row can differ from 0.1.
-                pfadArray(arrayLength - 1, richtungsArray(0)) = sKorrektur * zaehler * richtung
-                pfadArray(arrayLength - 1, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI) * -1
-                pfadArray(arrayLength - 1, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
+                pfadArray(arrayLength - 1, richtungsArray(0)) = sKorrektur * winkelGrad * richtung
+                pfadArray(arrayLength - 1, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * -1
+                pfadArray(arrayLength - 1, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
             Else
                 'Tool path in left section 
                 For p = 0 To Zahnbreiteint - 1
-                    zaehler = 1 / sKorrektur * p / 10
-                    pfadArray(p, richtungsArray(0)) = sKorrektur * zaehler * richtung
-                    pfadArray(p, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI)
-                    pfadArray(p, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
+                    winkelGrad = 1 / sKorrektur * p / 10
+                    pfadArray(p, richtungsArray(0)) = sKorrektur * winkelGrad * richtung
+                    pfadArray(p, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+                    pfadArray(p, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
                 Next
-                zaehler = 1 / sKorrektur * ZahnBreite
-                pfadArray(Zahnbreiteint, richtungsArray(0)) = sKorrektur * zaehler * richtung
-                pfadArray(Zahnbreiteint, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI)
-                pfadArray(Zahnbreiteint, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
+                winkelGrad = 1 / sKorrektur * ZahnBreite
+                pfadArray(Zahnbreiteint, richtungsArray(0)) = sKorrektur * winkelGrad * richtung
+                pfadArray(Zahnbreiteint, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+                pfadArray(Zahnbreiteint, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
                 'Tool path in middle section
                 For p = Zahnbreiteint + 1 To arrayLength - 2
-                    zaehler = 1 / sKorrektur * p / 10
-                    pfadArray(p, richtungsArray(0)) = sKorrektur * zaehler * richtung
-                    pfadArray(p, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI)
-                    pfadArray(p, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
+                    winkelGrad = 1 / sKorrektur * p / 10
+                    pfadArray(p, richtungsArray(0)) = sKorrektur * winkelGrad * richtung
+                    pfadArray(p, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+                    pfadArray(p, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
                 Next
 
                 'Tool path in last section
-                zaehler = 1 / sKorrektur * (ZahnBreite + breite)
-                pfadArray(arrayLength - 1, richtungsArray(0)) = sKorrektur * zaehler * richtung
-                pfadArray(arrayLength - 1, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI)
-                pfadArray(arrayLength - 1, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
+                winkelGrad = 1 / sKorrektur * (ZahnBreite + breite)
+                pfadArray(arrayLength - 1, richtungsArray(0)) = sKorrektur * winkelGrad * richtung
+                pfadArray(arrayLength - 1, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+                pfadArray(arrayLength - 1, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 
             End If
 
@@ -203,7 +203,7 @@ Partial Module INV
             'Calculation of correction
             '//////////////////////////////////////////////////////////
             umdrehungen = (ZahnBreite / helPitch)
-            zaehler = 0
+            winkelGrad = 0
             inkrement = 2 * umdrehungen
             sKorrektur = ZahnBreite / inkrement
 
@@ -221,27 +221,27 @@ Partial Module INV
             If leftright = True Then
                 'Tool path in left section 
                 For p = 0 To arrayLength - 2
-                    zaehler = 1 / sKorrektur * p / 10
-                    pfadArray(p, richtungsArray(0)) = sKorrektur * zaehler * richtung
-                    pfadArray(p, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI) * -1
-                    pfadArray(p, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
+                    winkelGrad = 1 / sKorrektur * p / 10
+                    pfadArray(p, richtungsArray(0)) = sKorrektur * winkelGrad * richtung
+                    pfadArray(p, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * -1
+                    pfadArray(p, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
                 Next
-                zaehler = 1 / sKorrektur * ZahnBreite
-                pfadArray(arrayLength - 1, richtungsArray(0)) = sKorrektur * zaehler * richtung
-                pfadArray(arrayLength - 1, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI) * -1
-                pfadArray(arrayLength - 1, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
+                winkelGrad = 1 / sKorrektur * ZahnBreite
+                pfadArray(arrayLength - 1, richtungsArray(0)) = sKorrektur * winkelGrad * richtung
+                pfadArray(arrayLength - 1, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI) * -1
+                pfadArray(arrayLength - 1, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
             Else
                 'Tool path in left section 
                 For p = 0 To arrayLength - 2
-                    zaehler = 1 / sKorrektur * p / 10
-                    pfadArray(p, richtungsArray(0)) = sKorrektur * zaehler * richtung
-                    pfadArray(p, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI)
-                    pfadArray(p, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
+                    winkelGrad = 1 / sKorrektur * p / 10
+                    pfadArray(p, richtungsArray(0)) = sKorrektur * winkelGrad * richtung
+                    pfadArray(p, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+                    pfadArray(p, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
                 Next
-                zaehler = 1 / sKorrektur * ZahnBreite
-                pfadArray(arrayLength - 1, richtungsArray(0)) = sKorrektur * zaehler * richtung
-                pfadArray(arrayLength - 1, richtungsArray(1)) = radius * Math.Sin(zaehler * Math.PI)
-                pfadArray(arrayLength - 1, richtungsArray(2)) = radius * Math.Cos(zaehler * Math.PI)
+                winkelGrad = 1 / sKorrektur * ZahnBreite
+                pfadArray(arrayLength - 1, richtungsArray(0)) = sKorrektur * winkelGrad * richtung
+                pfadArray(arrayLength - 1, richtungsArray(1)) = radius * Math.Sin(winkelGrad * Math.PI)
+                pfadArray(arrayLength - 1, richtungsArray(2)) = radius * Math.Cos(winkelGrad * Math.PI)
 
             End If
 
