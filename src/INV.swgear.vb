@@ -81,7 +81,7 @@ Partial Module INV
         Dim planepoint As Inventor.Point
         Dim comb As Object
 
-        If InvApp Is Nothing = False Then
+        If InvApp IsNot Nothing Then
             InvApp.Visible = True
         Else
             MsgBox(lang.getText("msg_swnotfound"), MsgBoxStyle.OkOnly, msgboxHeadline)
@@ -148,7 +148,7 @@ Partial Module INV
                             End If
                         End If
 
-                        If selobj Is Nothing = False Then
+                        If selobj IsNot Nothing Then
                             If bfrmOffset = False Then
                                 offsetDialog = New frmOffset
                                 offsetDialog.ShowDialog()
@@ -169,7 +169,7 @@ Partial Module INV
 
                         End Try
                         If Not oAttributeSet Is Nothing Then
-                            If oAttributeSet.Item("GWJeA") Is Nothing = False Then
+                            If oAttributeSet.Item("GWJeA") IsNot Nothing Then
                                 attribut = oAttributeSet.Item("GWJeA")
                                 wertGWJeA = attribut.Value
                                 oXml = New System.Xml.XmlDocument
@@ -178,14 +178,14 @@ Partial Module INV
                                 oXml.XmlResolver = Nothing
                                 oXml.LoadXml(wertGWJeA)
                                 oNodelist = oXml.GetElementsByTagName("Calculation")
-                                If oNodelist(0) Is Nothing = False Then
+                                If oNodelist(0) IsNot Nothing Then
                                     helpstr = oNodelist(0).Attributes.GetNamedItem("type").Value
                                 End If
                                 ' Only GearPair and PlanetaryGearTrain data qualifies for changing
                                 ' an existing gear.
                                 If helpstr = "GearPair" Or helpstr = "PlanetaryGearTrain" Then
                                     oNodelist = oXml.GetElementsByTagName("Geometrie")
-                                    If oNodelist(0) Is Nothing = False Then
+                                    If oNodelist(0) IsNot Nothing Then
                                         ' If the XML has no Geometrie node, beta stays -1 and is
                                         ' treated as helical. The attribute text becomes a Double
                                         ' through implicit conversion with the current culture.
@@ -266,7 +266,7 @@ Partial Module INV
                     ' Option Strict Off, Count is read as a Boolean, so any nonzero count counts
                     ' as having features.
                     PartCompDef = invpart.ComponentDefinition
-                    If PartCompDef Is Nothing = False Then
+                    If PartCompDef IsNot Nothing Then
                         If PartCompDef.Features.Count Then
                             invpart = InvApp.Documents.Add(DocumentTypeEnum.kPartDocumentObject, InvApp.GetTemplateFile(DocumentTypeEnum.kPartDocumentObject))
                         End If
@@ -388,7 +388,7 @@ Partial Module INV
             End If
 
             'Welle/Nabe bei Zylinderrad
-            If selobj Is Nothing = False Then
+            If selobj IsNot Nothing Then
                 startpunkty = 0
                 startpunktx = 0
                 ' Only a face whose normal lies on a model axis gets a work axis. startpunktx and
@@ -672,227 +672,227 @@ Beginn:
         If gear.beta <> 0 Then
             connectionType = i
         End If
-        If invpart Is Nothing = False Then
+        If invpart IsNot Nothing Then
             Marshal.ReleaseComObject(invpart)
             invpart = Nothing
         End If
-        If selobj Is Nothing = False Then
+        If selobj IsNot Nothing Then
             Marshal.ReleaseComObject(selobj)
             selobj = Nothing
         End If
 
-        If PartCompDef Is Nothing = False Then
+        If PartCompDef IsNot Nothing Then
             Marshal.ReleaseComObject(PartCompDef)
             PartCompDef = Nothing
         End If
 
-        If tg Is Nothing = False Then
+        If tg IsNot Nothing Then
             Marshal.ReleaseComObject(tg)
             tg = Nothing
         End If
 
-        If Sketch_New_1 Is Nothing = False Then
+        If Sketch_New_1 IsNot Nothing Then
             Marshal.ReleaseComObject(Sketch_New_1)
             Sketch_New_1 = Nothing
         End If
-        If profilSketch Is Nothing = False Then
+        If profilSketch IsNot Nothing Then
             Marshal.ReleaseComObject(profilSketch)
             profilSketch = Nothing
         End If
-        If auslaufSketchAnfang Is Nothing = False Then
+        If auslaufSketchAnfang IsNot Nothing Then
             Marshal.ReleaseComObject(auslaufSketchAnfang)
             auslaufSketchAnfang = Nothing
         End If
-        If auslaufSketchEnde Is Nothing = False Then
+        If auslaufSketchEnde IsNot Nothing Then
             Marshal.ReleaseComObject(auslaufSketchEnde)
             auslaufSketchEnde = Nothing
         End If
 
-        If aussendurchmesser Is Nothing = False Then
+        If aussendurchmesser IsNot Nothing Then
             Marshal.ReleaseComObject(aussendurchmesser)
             aussendurchmesser = Nothing
         End If
-        If bohrung Is Nothing = False Then
+        If bohrung IsNot Nothing Then
             Marshal.ReleaseComObject(bohrung)
             bohrung = Nothing
         End If
-        If extrude1 Is Nothing = False Then
+        If extrude1 IsNot Nothing Then
             Marshal.ReleaseComObject(extrude1)
             extrude1 = Nothing
         End If
-        If oworkaxis Is Nothing = False Then
+        If oworkaxis IsNot Nothing Then
             Marshal.ReleaseComObject(oworkaxis)
             oworkaxis = Nothing
         End If
 
-        If colFE Is Nothing = False Then
+        If colFE IsNot Nothing Then
             Marshal.ReleaseComObject(colFE)
             colFE = Nothing
         End If
-        If colFA Is Nothing = False Then
+        If colFA IsNot Nothing Then
             Marshal.ReleaseComObject(colFA)
             colFA = Nothing
         End If
-        If AuslaufRotationAnfang Is Nothing = False Then
+        If AuslaufRotationAnfang IsNot Nothing Then
             Marshal.ReleaseComObject(AuslaufRotationAnfang)
             AuslaufRotationAnfang = Nothing
         End If
-        If AuslaufRotationEnde Is Nothing = False Then
+        If AuslaufRotationEnde IsNot Nothing Then
             Marshal.ReleaseComObject(AuslaufRotationEnde)
             AuslaufRotationEnde = Nothing
         End If
-        If oworkaxis_ Is Nothing = False Then
+        If oworkaxis_ IsNot Nothing Then
             Marshal.ReleaseComObject(oworkaxis_)
             oworkaxis_ = Nothing
         End If
-        If oCamera Is Nothing = False Then
+        If oCamera IsNot Nothing Then
             Marshal.ReleaseComObject(oCamera)
             oCamera = Nothing
         End If
 
 
-        If kantenarray Is Nothing = False Then
+        If kantenarray IsNot Nothing Then
             For count As Integer = 1 To kantenarray.Count
-                If kantenarray.Item(count) Is Nothing = False Then
+                If kantenarray.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(kantenarray.Item(count))
                 End If
             Next
             kantenarray = Nothing
         End If
 
-        If oSelSet Is Nothing = False Then
+        If oSelSet IsNot Nothing Then
             For count As Integer = 1 To oSelSet.Count
-                If oSelSet.Item(count) Is Nothing = False Then
+                If oSelSet.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(oSelSet.Item(count))
                 End If
             Next
             oSelSet = Nothing
         End If
 
-        If kreisbogen_profil Is Nothing = False Then
+        If kreisbogen_profil IsNot Nothing Then
             For count As Integer = 1 To kreisbogen_profil.Count
-                If kreisbogen_profil.Item(count) Is Nothing = False Then
+                If kreisbogen_profil.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(kreisbogen_profil.Item(count))
                 End If
             Next
             kreisbogen_profil = Nothing
         End If
-        If zahnProfil Is Nothing = False Then
+        If zahnProfil IsNot Nothing Then
             For count As Integer = 1 To zahnProfil.Count
-                If zahnProfil.Item(count) Is Nothing = False Then
+                If zahnProfil.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(zahnProfil.Item(count))
                 End If
             Next
             zahnProfil = Nothing
         End If
-        If splinearray Is Nothing = False Then
+        If splinearray IsNot Nothing Then
             For count As Integer = 0 To splinearray.Length - 1
-                If splinearray(count) Is Nothing = False Then
+                If splinearray(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(splinearray(count))
                 End If
             Next
             splinearray = Nothing
         End If
-        If geradearray Is Nothing = False Then
+        If geradearray IsNot Nothing Then
             For count As Integer = 0 To geradearray.Length - 1
-                If geradearray(count) Is Nothing = False Then
+                If geradearray(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(geradearray(count))
                 End If
             Next
             geradearray = Nothing
         End If
-        If boegenarray Is Nothing = False Then
+        If boegenarray IsNot Nothing Then
             For count As Integer = 0 To boegenarray.Length - 1
-                If boegenarray(count) Is Nothing = False Then
+                If boegenarray(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(boegenarray(count))
                 End If
             Next
             boegenarray = Nothing
         End If
-        If profilAnfang Is Nothing = False Then
+        If profilAnfang IsNot Nothing Then
             For count As Integer = 1 To profilAnfang.Count
-                If profilAnfang.Item(count) Is Nothing = False Then
+                If profilAnfang.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(profilAnfang.Item(count))
                 End If
             Next
             profilAnfang = Nothing
         End If
-        If profilEnde Is Nothing = False Then
+        If profilEnde IsNot Nothing Then
             For count As Integer = 1 To profilEnde.Count
-                If profilEnde.Item(count) Is Nothing = False Then
+                If profilEnde.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(profilEnde.Item(count))
                 End If
             Next
             profilEnde = Nothing
         End If
 
-        If AuslaufCollection Is Nothing = False Then
+        If AuslaufCollection IsNot Nothing Then
             For count As Integer = 1 To AuslaufCollection.Count
-                If AuslaufCollection.Item(count) Is Nothing = False Then
+                If AuslaufCollection.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(AuslaufCollection.Item(count))
                 End If
             Next
             AuslaufCollection = Nothing
         End If
-        If col Is Nothing = False Then
+        If col IsNot Nothing Then
             For count As Integer = 1 To col.Count
-                If col.Item(count) Is Nothing = False Then
+                If col.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(col.Item(count))
                 End If
             Next
             col = Nothing
         End If
-        If oSketchPoints Is Nothing = False Then
+        If oSketchPoints IsNot Nothing Then
             For count As Integer = 1 To oSketchPoints.Count
-                If oSketchPoints.Item(count) Is Nothing = False Then
+                If oSketchPoints.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(oSketchPoints.Item(count))
                 End If
             Next
             oSketchPoints = Nothing
         End If
-        If punkte Is Nothing = False Then
+        If punkte IsNot Nothing Then
             For count As Integer = 0 To punkte.Length - 1
-                If punkte(count) Is Nothing = False Then
+                If punkte(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(punkte(count))
                     punkte(count) = Nothing
                 End If
             Next
             punkte = Nothing
         End If
-        If swOptions Is Nothing = False Then
+        If swOptions IsNot Nothing Then
             Marshal.ReleaseComObject(swOptions)
             swOptions = Nothing
         End If
-        If Dimension Is Nothing = False Then
+        If Dimension IsNot Nothing Then
             Marshal.ReleaseComObject(Dimension)
             Dimension = Nothing
         End If
-        If inputparam Is Nothing = False Then
+        If inputparam IsNot Nothing Then
             Marshal.ReleaseComObject(inputparam)
             inputparam = Nothing
         End If
-        If FeatureDimensions Is Nothing = False Then
+        If FeatureDimensions IsNot Nothing Then
             Marshal.ReleaseComObject(FeatureDimensions)
             FeatureDimensions = Nothing
         End If
-        If FeatureDimension Is Nothing = False Then
+        If FeatureDimension IsNot Nothing Then
             Marshal.ReleaseComObject(FeatureDimension)
             FeatureDimension = Nothing
         End If
 
-        If PlanarSketches Is Nothing = False Then
+        If PlanarSketches IsNot Nothing Then
             Marshal.ReleaseComObject(PlanarSketches)
             PlanarSketches = Nothing
         End If
-        If dimconstraint Is Nothing = False Then
+        If dimconstraint IsNot Nothing Then
             Marshal.ReleaseComObject(dimconstraint)
             dimconstraint = Nothing
         End If
-        If zirkular1 Is Nothing = False Then
+        If zirkular1 IsNot Nothing Then
             Marshal.ReleaseComObject(zirkular1)
             zirkular1 = Nothing
         End If
-        If auswahl Is Nothing = False Then
+        If auswahl IsNot Nothing Then
             Marshal.ReleaseComObject(auswahl)
             auswahl = Nothing
         End If
