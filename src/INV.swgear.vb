@@ -608,7 +608,6 @@ Partial Module INV
                     End If
                 End If
 
-                Dim augle As Object = 47361
                 ' For a blank built here, the pattern uses the same third work axis as the blank
                 ' and the coil.
                 If selobj Is Nothing Then
@@ -619,9 +618,9 @@ Partial Module INV
                 ' apart. For example, z 20 and toothCount 3 give 4 copies over 3·2π/20 = 0.942
                 ' rad.
                 If System.Math.Abs(gear.z) = wz_total Or useToothCount = False Then
-                    zirkular1 = PartCompDef.Features.CircularPatternFeatures.Add(AuslaufCollection, oworkaxis, True, System.Math.Abs(gear.z), 2 * Pi(), True, augle)
+                    zirkular1 = PartCompDef.Features.CircularPatternFeatures.Add(AuslaufCollection, oworkaxis, True, System.Math.Abs(gear.z), 2 * Pi(), True, PatternComputeTypeEnum.kIdenticalCompute)
                 Else
-                    zirkular1 = PartCompDef.Features.CircularPatternFeatures.Add(AuslaufCollection, oworkaxis, True, System.Math.Abs(wz_total), 2 * Pi() / System.Math.Abs(gear.z) * (wz_total - 1), True, augle)
+                    zirkular1 = PartCompDef.Features.CircularPatternFeatures.Add(AuslaufCollection, oworkaxis, True, System.Math.Abs(wz_total), 2 * Pi() / System.Math.Abs(gear.z) * (wz_total - 1), True, PatternComputeTypeEnum.kIdenticalCompute)
                 End If
                 FeatureDimensions = zirkular1.FeatureDimensions
                 ' Item(2) is named as the count and Item(1) as the angle. Both names depend on
