@@ -50,14 +50,14 @@ Partial Module INV
         Dim colFA As Object = Nothing
         Dim AuslaufRotationAnfang As Object = Nothing
         Dim AuslaufRotationEnde As Object = Nothing
-        Dim oworkaxis_ As Object = Nothing
+        Dim oView As Object = Nothing
         Dim oCamera As Object = Nothing
         Dim oAttributeSets As AttributeSets = Nothing
         Dim oAttributeSet As AttributeSet = Nothing
         Dim attribut As Inventor.Attribute = Nothing
         Dim oXml As System.Xml.XmlDocument = Nothing
         Dim oNodelist As System.Xml.XmlNodeList = Nothing
-        Dim swOptions As Point2d = Nothing
+        Dim textPoint As Point2d = Nothing
         Dim Dimension As DiameterDimConstraint = Nothing
         Dim wertGWJeA As String
         Dim inputparam As Parameter = Nothing
@@ -226,8 +226,8 @@ Partial Module INV
                                                     auswahl = oSelSet.Item(1)
                                                     Call swgearChange(InvApp, invpart, auswahl)
                                                     Call savedatatoCAD(InvApp, invpart, auswahl, gear.XML_Data)
-                                                    oworkaxis_ = InvApp.ActiveView
-                                                    oCamera = oworkaxis_.Camera
+                                                    oView = InvApp.ActiveView
+                                                    oCamera = oView.Camera
                                                     oCamera.ViewOrientationType = ViewOrientationTypeEnum.kIsoTopLeftViewOrientation
                                                     oCamera.Apply()
                                                     InvApp.ActiveView.Fit(True)
@@ -310,8 +310,8 @@ Partial Module INV
                 da = Abs(gear.d_a + gear.A_da_userDefined / 1000)
                 kreise = 1
                 aussendurchmesser = Sketch_New_1.SketchCircles.AddByCenterRadius(tg.CreatePoint2d(0, 0), da / 20)
-                swOptions = tg.CreatePoint2d((da / 20), (da / 20))
-                Dimension = Sketch_New_1.DimensionConstraints.AddDiameter(aussendurchmesser, swOptions)
+                textPoint = tg.CreatePoint2d((da / 20), (da / 20))
+                Dimension = Sketch_New_1.DimensionConstraints.AddDiameter(aussendurchmesser, textPoint)
                 inputparam = Dimension.Parameter
                 tmp_sk_name = Sketch_New_1.Name
                 tmp_sk_name = tmp_sk_name.Replace(" ", "")
@@ -327,8 +327,8 @@ Partial Module INV
                 If gear.z < 0 Then
                     bohrung = Sketch_New_1.SketchCircles.AddByCenterRadius(tg.CreatePoint2d(0, 0), System.Math.Abs(gear.Innendurchmesser) / 20)
                     kreise = 2
-                    swOptions = tg.CreatePoint2d((gear.Innendurchmesser / 20), (gear.Innendurchmesser / 20))
-                    Dimension = Sketch_New_1.DimensionConstraints.AddDiameter(bohrung, swOptions)
+                    textPoint = tg.CreatePoint2d((gear.Innendurchmesser / 20), (gear.Innendurchmesser / 20))
+                    Dimension = Sketch_New_1.DimensionConstraints.AddDiameter(bohrung, textPoint)
                     inputparam = Dimension.Parameter
                     tmp_sk_name = Sketch_New_1.Name
                     tmp_sk_name = tmp_sk_name.Replace(" ", "")
@@ -338,8 +338,8 @@ Partial Module INV
                 If gear.Innendurchmesser <> 0 And gear.z > 0 Then
                     bohrung = Sketch_New_1.SketchCircles.AddByCenterRadius(tg.CreatePoint2d(0, 0), System.Math.Abs(gear.Innendurchmesser) / 20)
                     kreise = 2
-                    swOptions = tg.CreatePoint2d((gear.Innendurchmesser / 20), (gear.Innendurchmesser / 20))
-                    Dimension = Sketch_New_1.DimensionConstraints.AddDiameter(bohrung, swOptions)
+                    textPoint = tg.CreatePoint2d((gear.Innendurchmesser / 20), (gear.Innendurchmesser / 20))
+                    Dimension = Sketch_New_1.DimensionConstraints.AddDiameter(bohrung, textPoint)
                     inputparam = Dimension.Parameter
                     tmp_sk_name = Sketch_New_1.Name
                     tmp_sk_name = tmp_sk_name.Replace(" ", "")
@@ -650,8 +650,8 @@ Partial Module INV
             ' back from a selected extrude or coil feature.
             savedatatoCAD(InvApp, invpart, colFE, gear.XML_Data)
 
-            oworkaxis_ = InvApp.ActiveView                                                              'Ansicht ändern
-            oCamera = oworkaxis_.Camera
+            oView = InvApp.ActiveView                                                              'Ansicht ändern
+            oCamera = oView.Camera
             oCamera.ViewOrientationType = ViewOrientationTypeEnum.kIsoTopLeftViewOrientation
             oCamera.Apply()
             InvApp.ActiveView.Fit(True)
@@ -740,9 +740,9 @@ Beginn:
             Marshal.ReleaseComObject(AuslaufRotationEnde)
             AuslaufRotationEnde = Nothing
         End If
-        If oworkaxis_ IsNot Nothing Then
-            Marshal.ReleaseComObject(oworkaxis_)
-            oworkaxis_ = Nothing
+        If oView IsNot Nothing Then
+            Marshal.ReleaseComObject(oView)
+            oView = Nothing
         End If
         If oCamera IsNot Nothing Then
             Marshal.ReleaseComObject(oCamera)
@@ -858,9 +858,9 @@ Beginn:
             Next
             punkte = Nothing
         End If
-        If swOptions IsNot Nothing Then
-            Marshal.ReleaseComObject(swOptions)
-            swOptions = Nothing
+        If textPoint IsNot Nothing Then
+            Marshal.ReleaseComObject(textPoint)
+            textPoint = Nothing
         End If
         If Dimension IsNot Nothing Then
             Marshal.ReleaseComObject(Dimension)
