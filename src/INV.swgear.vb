@@ -13,10 +13,10 @@ Partial Module INV
     ''' </summary>
     Public Sub swgear()
 
-        Dim i As Integer
+        Dim savedConnectionType As Integer
         Dim wz_total As Integer
         Dim da As Double
-        Dim lk As Boolean
+        Dim neuerRohling As Boolean
         Dim kreishelp As Integer
         Dim kreise As Integer
         Dim ebenenIndex As Integer
@@ -79,7 +79,7 @@ Partial Module INV
         Dim sketchItem As Inventor.PlanarSketch
         Dim messageGE As frmMessageGE
         Dim planepoint As Inventor.Point
-        Dim comb As Object
+        Dim oFace As Object
 
         If InvApp IsNot Nothing Then
             InvApp.Visible = True
@@ -87,10 +87,10 @@ Partial Module INV
             MsgBox(lang.getText("msg_swnotfound"), MsgBoxStyle.OkOnly, msgboxHeadline)
             Exit Sub
         End If
-        ' A helical gear runs with connectionType forced to 0. The old value is kept in i, and
-        ' Beginn puts it back from i, so i must not be reused for anything else in this routine.
+        ' A helical gear runs with connectionType forced to 0. The old value is kept in
+        ' savedConnectionType, and Beginn puts it back from there.
         If gear.beta <> 0 Then
-            i = connectionType
+            savedConnectionType = connectionType
             connectionType = 0
         End If
         Try
@@ -116,7 +116,7 @@ Partial Module INV
             auslauf2 = 0
             auslaufAnfang = False
             auslaufEnde = False
-            lk = False
+            neuerRohling = False
             kantenarray = InvApp.TransientObjects.CreateEdgeCollection
             If InvApp.ActiveDocumentType = DocumentTypeEnum.kPartDocumentObject Then
                 invpart = InvApp.ActiveDocument
@@ -289,7 +289,7 @@ Partial Module INV
                 messageGE.Dispose()
             End If
             If selobj Is Nothing Then
-                lk = True
+                neuerRohling = True
                 If InvApp.SoftwareVersion.Major > 11 Then
                     ' An open sketch is closed first. The blank goes on the third origin work
                     ' plane, since the teeth are patterned about the Z axis.
@@ -360,20 +360,20 @@ Partial Module INV
                 inputparam.Name = tmp_sk_name & "_eA_lw"
 
                 If kreise = 1 Then
-                    For Each comb In extrude1.Faces
-                        If comb.Edges.Count = 1 Then
-                            kantenarray.Add(comb.Edges(1))
+                    For Each oFace In extrude1.Faces
+                        If oFace.Edges.Count = 1 Then
+                            kantenarray.Add(oFace.Edges(1))
                         End If
 
                     Next
                 End If
                 If kreise = 2 Then
-                    For Each comb In extrude1.Faces
-                        If comb.Edges.Count = 2 And comb.SurfaceType = SurfaceTypeEnum.kPlaneSurface Then
+                    For Each oFace In extrude1.Faces
+                        If oFace.Edges.Count = 2 And oFace.SurfaceType = SurfaceTypeEnum.kPlaneSurface Then
                             If gear.z > 0 Then
-                                kantenarray.Add(comb.Edges(2))
+                                kantenarray.Add(oFace.Edges(2))
                             Else
-                                kantenarray.Add(comb.Edges(1))
+                                kantenarray.Add(oFace.Edges(1))
                             End If
 
                         End If
@@ -586,7 +586,7 @@ Partial Module INV
                         End If
                     End If
                 Else
-                    If lk = True Then
+                    If neuerRohling = True Then
                         ' bf is p_x·|z| converted to cm. A coil of drehungen turns over hoehe
                         ' therefore has a pitch of exactly bf. For example, p_x 40, z 25 and b 25
                         ' give bf 100, hoehe 2.5 and 0.025 turns, which is 9° of twist.
@@ -669,7 +669,7 @@ Partial Module INV
 ' documents and features stay in Inventor.
 Beginn:
         If gear.beta <> 0 Then
-            connectionType = i
+            connectionType = savedConnectionType
         End If
         If invpart IsNot Nothing Then
             Marshal.ReleaseComObject(invpart)
