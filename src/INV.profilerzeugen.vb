@@ -19,7 +19,7 @@ Partial Module INV
 		Dim poix As Double
 		
 		Dim sketchPoints As SketchPoints = Nothing, sketchLines As SketchLines = Nothing
-        Dim FUCollObj As Inventor.ObjectCollection = Nothing, FL2CollObj As Inventor.ObjectCollection = Nothing, FL1CollObj As Inventor.ObjectCollection = Nothing, ZPKA2CollObj As Inventor.ObjectCollection = Nothing
+        Dim FUCollObj As Inventor.ObjectCollection = Nothing, FUlinksCollObj As Inventor.ObjectCollection = Nothing, FL1CollObj As Inventor.ObjectCollection = Nothing, ZPKA2CollObj As Inventor.ObjectCollection = Nothing
 		
         Dim skpoint(1) As SketchPoint, skpointClose(1) As SketchPoint
 		
@@ -42,14 +42,14 @@ Partial Module INV
             ' Slope of the line through the two KK1 points, which the /10 scaling does not change.
             ' The two points must differ in x, because Double division by zero yields Infinity
             ' rather than an error.
-            Dim mMittelpunktx As Double = (gear.KK1array(0).y - gear.KK1array(1).y) / (gear.KK1array(0).x - gear.KK1array(1).x)
+            Dim steigung As Double = (gear.KK1array(0).y - gear.KK1array(1).y) / (gear.KK1array(0).x - gear.KK1array(1).x)
             ' Intercept in sketch units. For example, points (20, 10) and (10, 5) give slope 0.5
             ' and b = 1 - 0.5 * 2 = 0.
-            Dim b As Double = ((gear.KK1array(0).y / 10) - ((mMittelpunktx * gear.KK1array(0).x) / 10))
+            Dim b As Double = ((gear.KK1array(0).y / 10) - ((steigung * gear.KK1array(0).x) / 10))
             ' Steps 0.5 sketch units toward smaller x from KK1array(0) along the same line. With
             ' the example, poix = 1.5 and Poiy = 0.75. poix is read again for the relief point.
             poix = ((gear.KK1array(0).x / 10) - 0.5)
-            Dim Poiy As Double = poix * mMittelpunktx + b
+            Dim Poiy As Double = poix * steigung + b
             ' Every gear coordinate is divided by 10 before it reaches the sketch. Offsets such as
             ' 0.5 and fraeserRadius are added after the division and are already in sketch units.
             skpoint(0) = sketchPoints.Add(objTG.CreatePoint2d(gear.KK1array(1).x / 10, gear.KK1array(1).y / 10))
@@ -301,7 +301,7 @@ Partial Module INV
                 'Fußgrundkreis Links
 
 
-                FL2CollObj = InvApp.TransientObjects.CreateObjectCollection()
+                FUlinksCollObj = InvApp.TransientObjects.CreateObjectCollection()
 
 
                 Indexzaehler = 0
@@ -312,10 +312,10 @@ Partial Module INV
                     ' The same points mirrored in x give the left half. It also ends at x = 0, so
                     ' splines 1 and 3 meet there end to end.
                     Evolventencurve(Indexzaehler) = objTG.CreatePoint2d(-1 * objPt.x / 10, objPt.y / 10)
-                    FL2CollObj.Add(Evolventencurve(Indexzaehler))
+                    FUlinksCollObj.Add(Evolventencurve(Indexzaehler))
 
                     If objPt.x = 0 Then
-                        objSplineArray(3) = sketch.SketchSplines.Add(FL2CollObj, Inventor.SplineFitMethodEnum.kSweetSplineFit)
+                        objSplineArray(3) = sketch.SketchSplines.Add(FUlinksCollObj, Inventor.SplineFitMethodEnum.kSweetSplineFit)
                         objSplineArray(3).FitMethod = Inventor.SplineFitMethodEnum.kACADSplineFit
                         Exit For
                     End If
@@ -427,11 +427,11 @@ Partial Module INV
 		' FUSSGERADE Links
 		
         If gear.KK = True Then
-            Dim mMittelpunktx As Double = (gear.KK2array(0).y - gear.KK2array(1).y) / (gear.KK2array(0).x - gear.KK2array(1).x)
-            Dim b As Double = ((gear.KK2array(0).y / 10) - ((mMittelpunktx * gear.KK2array(0).x) / 10))
+            Dim steigung As Double = (gear.KK2array(0).y - gear.KK2array(1).y) / (gear.KK2array(0).x - gear.KK2array(1).x)
+            Dim b As Double = ((gear.KK2array(0).y / 10) - ((steigung * gear.KK2array(0).x) / 10))
             ' Mirror of the left side: 0.5 sketch units toward larger x from KK2array(1).
             Dim poix2 As Double = ((gear.KK2array(1).x / 10) + 0.5)
-            Dim Poiy As Double = poix2 * mMittelpunktx + b
+            Dim Poiy As Double = poix2 * steigung + b
             skpointClose(1) = sketchPoints.Add(objTG.CreatePoint2d(gear.KK2array(0).x / 10, gear.KK2array(0).y / 10))
             skpointClose(0) = sketchPoints.Add(objTG.CreatePoint2d(poix2, Poiy))
             objLineArray(1) = sketch.SketchLines.AddByTwoPoints(skpointClose(0), skpointClose(1))
@@ -676,14 +676,14 @@ Partial Module INV
             'UPGRADE_NOTE: Das Objekt ZPKA2CollObj wurde auf nichts festgelegt. Klicken Sie hier für weitere Informationen: 'ms.help?keyword=6E35BFF6-CD74-4B09-9689-3E1A43DF8969'
             ZPKA2CollObj = Nothing
         End If
-		If Not FL2CollObj Is Nothing Then
-			For i = 1 To FL2CollObj.Count
-				If Not FL2CollObj.Item(i) Is Nothing Then
-					System.Runtime.InteropServices.Marshal.ReleaseComObject(FL2CollObj.Item(i))
+		If Not FUlinksCollObj Is Nothing Then
+			For i = 1 To FUlinksCollObj.Count
+				If Not FUlinksCollObj.Item(i) Is Nothing Then
+					System.Runtime.InteropServices.Marshal.ReleaseComObject(FUlinksCollObj.Item(i))
 				End If
 			Next i
-            'UPGRADE_NOTE: Das Objekt FL2CollObj wurde auf nichts festgelegt. Klicken Sie hier für weitere Informationen: 'ms.help?keyword=6E35BFF6-CD74-4B09-9689-3E1A43DF8969'
-            FL2CollObj = Nothing
+            'UPGRADE_NOTE: Das Objekt FUlinksCollObj wurde auf nichts festgelegt. Klicken Sie hier für weitere Informationen: 'ms.help?keyword=6E35BFF6-CD74-4B09-9689-3E1A43DF8969'
+            FUlinksCollObj = Nothing
         End If
 		If Not sketchPoints Is Nothing Then
 			' Walks every point in the sketch, not only those added by this method.
