@@ -438,7 +438,7 @@ Partial Module INV
 
             'Geradenprofilverbindungne...
             'FUSSGRUNDKREISVERBINDUNG REGELN
-            If fraeserRadius = 0 = True Or gear.beta <> 0 Then
+            If fraeserRadius = 0 Or gear.beta <> 0 Then
                 ' A z of zero or less gets a straight line instead of an arc about the origin.
                 If gear.z > 0 Then
                     cp1 = objTG.CreatePoint2d(0, 0)
