@@ -14,7 +14,7 @@ Partial Module INV
                                      ByRef oFace As Object, ByRef objZahn As Object, ByRef oaxis As Object, ByRef rootX As Double, ByRef rootY As Double)
 
         Dim objProfile As Profile = Nothing
-        Dim a As Integer = Nothing
+        Dim a As Integer
         Dim b As Boolean
         Dim c As Double
         Dim d As Double
@@ -49,7 +49,7 @@ Partial Module INV
         Dim zFakS As Double
         Dim ind1(2) As Integer
         Dim kreisAnzahl As Double
-        Dim i As Double
+        Dim helPitch As Double
         Dim schraegungsrichtung As Boolean
         Dim schleife As Integer
         Dim x As Double
@@ -66,9 +66,9 @@ Partial Module INV
         ' flag for the coil cut. Together with b = True, this default matches a work plane whose
         ' normal is +1.
         zFakS = -1
-        ' i = gear.p_x / 10 × |gear.z|. For example, p_x = 12 and z = 20 give i = 24. A zero z
-        ' makes i zero, and c in the coil branch then becomes infinite.
-        i = (gear.p_x / 10) * Math.Abs(gear.z)
+        ' helPitch = gear.p_x / 10 × |gear.z|. For example, p_x = 12 and z = 20 give helPitch =
+        ' 24. A zero z makes helPitch zero, and c in the coil branch then becomes infinite.
+        helPitch = (gear.p_x / 10) * Math.Abs(gear.z)
         ' Only the coil cut uses this profile; the sweeps take a fresh profile after their profile
         ' points are added to objZahnSketch.
         objProfile = objZahnSketch.Profiles.AddForSolid
@@ -193,10 +193,10 @@ Partial Module INV
 
 
         ' With neither run-out, the gap is one coil cut of c turns over height d. For example, b =
-        ' 30 and i = 24 give d = 3 and c = 3 / 24 = 0.125 turns.
+        ' 30 and helPitch = 24 give d = 3 and c = 3 / 24 = 0.125 turns.
         If Not auslaufAnfang And Not auslaufEnde Then
             'kein Auslauf
-            c = (gear.b / 10) / i
+            c = (gear.b / 10) / helPitch
             d = gear.b / 10
             ' The second = is a comparison, not an assignment. The local is still False at this
             ' point, so the line yields gear.schraegungsrichtung itself.
@@ -228,7 +228,7 @@ Partial Module INV
                 ' The loops below read pointarray as rows of three coordinates and take
                 ' pointarray.Length / 3 as the row count. Start paths are calculated with the
                 ' negated sign factor, end paths with zFakS unchanged.
-                Call SpiralberechnungAnfangFuss(y, i, fraeserRadius, gear.schraegungsrichtung, pointarray, auslauf1, zFakS * -1, ind1)
+                Call SpiralberechnungAnfangFuss(y, helPitch, fraeserRadius, gear.schraegungsrichtung, pointarray, auslauf1, zFakS * -1, ind1)
                 vectProf = objTG.CreatePoint2d(x, y)
 
                 ' The profile point is added to the tooth sketch so it can be included in the 3D
@@ -462,9 +462,9 @@ Partial Module INV
 
                 End If
 
-                ' Uses the same i, auslauf1, sign factor and ind1 as the root path; only the
+                ' Uses the same helPitch, auslauf1, sign factor and ind1 as the root path; only the
                 ' radius value and the cutter radius passed differ.
-                Call SpiralberechnungAnfangKopf(zahnfussauslaufcenter, i, e, gear.schraegungsrichtung, pointarray, auslauf1, zFakS * -1, ind1)
+                Call SpiralberechnungAnfangKopf(zahnfussauslaufcenter, helPitch, e, gear.schraegungsrichtung, pointarray, auslauf1, zFakS * -1, ind1)
 
                 If gear.tool_index = 2 Then
                     x = gear.StartKonstruierteEvolvente.x / 10
@@ -685,7 +685,7 @@ Partial Module INV
                 y = (gear.FUarray(gear.FUlength / 2).y / 10)
             End If
 
-            Call SpiralberechnungEndeFuss(y, i, fraeserRadius, gear.schraegungsrichtung, pointarray, d, zFakS, ind1)
+            Call SpiralberechnungEndeFuss(y, helPitch, fraeserRadius, gear.schraegungsrichtung, pointarray, d, zFakS, ind1)
             vectProf = objTG.CreatePoint2d(x, y)
 
             objProfilePoint(0) = objSketchPoints.Add(vectProf, True)
@@ -887,7 +887,7 @@ Partial Module INV
             End If
 
             ' Uses the same sign factor and length d as the end root path.
-            Call SpiralberechnungEndeKopf(zahnfussauslaufcenter, i, e, gear.schraegungsrichtung, pointarray, d, zFakS, ind1)
+            Call SpiralberechnungEndeKopf(zahnfussauslaufcenter, helPitch, e, gear.schraegungsrichtung, pointarray, d, zFakS, ind1)
 
 
             If gear.tool_index = 2 Then
