@@ -54,7 +54,7 @@ Partial Module INV
         Dim schleife As Integer
         Dim x As Double
         Dim y As Double
-        Dim zahnfussauslaufcenter As Double
+        Dim kopfRadius As Double
 
         ' ind1(0) is the coordinate column the gear axis runs along (0 = x, 1 = y, 2 = z), and the
         ' other two entries follow cyclically. This default, axis along z, stays in place when
@@ -437,8 +437,8 @@ Partial Module INV
 
                 ' Tip value = |d_a + A_da_userDefined / 1000| / 20. For example, d_a = 100 with no
                 ' user offset gives 5.
-                zahnfussauslaufcenter = Math.Abs(gear.d_a + (gear.A_da_userDefined / 1000))
-                zahnfussauslaufcenter /= 20
+                kopfRadius = Math.Abs(gear.d_a + (gear.A_da_userDefined / 1000))
+                kopfRadius /= 20
 
                 ' e is the cutter radius reduced by the radial distance from the profile point to
                 ' the tip value, and it is passed where the root path took fraeserRadius. For
@@ -446,25 +446,25 @@ Partial Module INV
                 If gear.z > 0 Then
 
                     If gear.tool_index = 2 Then
-                        e = fraeserRadius - ((zahnfussauslaufcenter) - (gear.StartKonstruierteEvolvente.y / 10))
+                        e = fraeserRadius - ((kopfRadius) - (gear.StartKonstruierteEvolvente.y / 10))
                     Else
-                        e = fraeserRadius - ((zahnfussauslaufcenter) - (((gear.FUarray(gear.FUlength / 2).y) / 10)))
+                        e = fraeserRadius - ((kopfRadius) - (((gear.FUarray(gear.FUlength / 2).y) / 10)))
                     End If
                 Else
                     ' When z is not positive (zero included), the distance is |y| minus the tip
                     ' value, and the tip value is then negated before the call.
                     If gear.tool_index = 2 Then
-                        e = fraeserRadius - ((Math.Abs(gear.StartKonstruierteEvolvente.y / 10)) - zahnfussauslaufcenter)
+                        e = fraeserRadius - ((Math.Abs(gear.StartKonstruierteEvolvente.y / 10)) - kopfRadius)
                     Else
-                        e = fraeserRadius - ((Math.Abs(((gear.FUarray(gear.FUlength / 2).y) / 10))) - zahnfussauslaufcenter)
+                        e = fraeserRadius - ((Math.Abs(((gear.FUarray(gear.FUlength / 2).y) / 10))) - kopfRadius)
                     End If
-                    zahnfussauslaufcenter *= -1
+                    kopfRadius *= -1
 
                 End If
 
                 ' Uses the same helPitch, auslauf1, sign factor and ind1 as the root path; only the
                 ' radius value and the cutter radius passed differ.
-                Call SpiralberechnungAnfangKopf(zahnfussauslaufcenter, helPitch, e, gear.schraegungsrichtung, pointarray, auslauf1, zFakS * -1, ind1)
+                Call SpiralberechnungAnfangKopf(kopfRadius, helPitch, e, gear.schraegungsrichtung, pointarray, auslauf1, zFakS * -1, ind1)
 
                 If gear.tool_index = 2 Then
                     x = gear.StartKonstruierteEvolvente.x / 10
@@ -853,8 +853,8 @@ Partial Module INV
 
 
             ' Same tip value as at the start.
-            zahnfussauslaufcenter = Math.Abs(gear.d_a + (gear.A_da_userDefined / 1000))
-            zahnfussauslaufcenter /= 20
+            kopfRadius = Math.Abs(gear.d_a + (gear.A_da_userDefined / 1000))
+            kopfRadius /= 20
 
             ' Without an end run-out, e is zero, matching the zeroed fraeserRadius.
             If auslaufEnde Then
@@ -862,15 +862,15 @@ Partial Module INV
                 If gear.z > 0 Then
 
                     If gear.tool_index = 2 Then
-                        e = fraeserRadius - ((zahnfussauslaufcenter) - (gear.StartKonstruierteEvolvente.y / 10))
+                        e = fraeserRadius - ((kopfRadius) - (gear.StartKonstruierteEvolvente.y / 10))
                     Else
-                        e = fraeserRadius - ((zahnfussauslaufcenter) - (((gear.FUarray(gear.FUlength / 2).y) / 10)))
+                        e = fraeserRadius - ((kopfRadius) - (((gear.FUarray(gear.FUlength / 2).y) / 10)))
                     End If
                 Else
                     If gear.tool_index = 2 Then
-                        e = fraeserRadius - ((Math.Abs(gear.StartKonstruierteEvolvente.y / 10)) - zahnfussauslaufcenter)
+                        e = fraeserRadius - ((Math.Abs(gear.StartKonstruierteEvolvente.y / 10)) - kopfRadius)
                     Else
-                        e = fraeserRadius - ((Math.Abs(((gear.FUarray(gear.FUlength / 2).y) / 10))) - zahnfussauslaufcenter)
+                        e = fraeserRadius - ((Math.Abs(((gear.FUarray(gear.FUlength / 2).y) / 10))) - kopfRadius)
                     End If
                 End If
 
@@ -882,12 +882,12 @@ Partial Module INV
 
             ' Here only a negative z negates the tip value; z = 0 keeps it positive.
             If gear.z < 0 Then
-                zahnfussauslaufcenter *= -1
+                kopfRadius *= -1
 
             End If
 
             ' Uses the same sign factor and length d as the end root path.
-            Call SpiralberechnungEndeKopf(zahnfussauslaufcenter, helPitch, e, gear.schraegungsrichtung, pointarray, d, zFakS, ind1)
+            Call SpiralberechnungEndeKopf(kopfRadius, helPitch, e, gear.schraegungsrichtung, pointarray, d, zFakS, ind1)
 
 
             If gear.tool_index = 2 Then
