@@ -403,8 +403,8 @@ Partial Module INV
                                 planepoint = selobj.Edges(kantenNr).Geometry.Center
                             End If
                         Next
-                        startpunkty = planepoint.Y
-                        startpunktx = planepoint.Z
+                        startpunktx = planepoint.Y
+                        startpunkty = planepoint.Z
                         oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, tg.CreateUnitVector(selobj.Geometry.Normal.x, selobj.Geometry.Normal.y, selobj.Geometry.Normal.z), True)
                     End If
 
@@ -415,8 +415,8 @@ Partial Module INV
                                 planepoint = selobj.Edges(kantenNr).Geometry.Center
                             End If
                         Next
-                        startpunkty = planepoint.X
-                        startpunktx = planepoint.Z
+                        startpunktx = planepoint.X
+                        startpunkty = planepoint.Z
                         oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, tg.CreateUnitVector(selobj.Geometry.Normal.x, selobj.Geometry.Normal.y, selobj.Geometry.Normal.z), True)
                     End If
 
@@ -427,23 +427,23 @@ Partial Module INV
                                 planepoint = selobj.Edges(kantenNr).Geometry.Center
                             End If
                         Next
-                        startpunkty = planepoint.X
-                        startpunktx = planepoint.Y
+                        startpunktx = planepoint.X
+                        startpunkty = planepoint.Y
                         oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, tg.CreateUnitVector(selobj.Geometry.Normal.x, selobj.Geometry.Normal.y, selobj.Geometry.Normal.z), True)
                     End If
                 ElseIf TypeOf selobj Is WorkPlane Then
                     planepoint = selobj.Plane.RootPoint
                     If Abs(selobj.Plane.Normal.x) = 1 Then
-                        startpunkty = planepoint.Y
-                        startpunktx = planepoint.Z
+                        startpunktx = planepoint.Y
+                        startpunkty = planepoint.Z
                     End If
                     If Abs(selobj.Plane.Normal.y) = 1 Then
-                        startpunkty = planepoint.X
-                        startpunktx = planepoint.Z
+                        startpunktx = planepoint.X
+                        startpunkty = planepoint.Z
                     End If
                     If Abs(selobj.Plane.Normal.z) = 1 Then
-                        startpunkty = planepoint.X
-                        startpunktx = planepoint.Y
+                        startpunktx = planepoint.X
+                        startpunkty = planepoint.Y
                     End If
                     oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, selobj.Plane.Normal, True)
                 End If
@@ -604,7 +604,7 @@ Partial Module INV
                     Else
                         ' On a selected face or plane, the helical cut is built about the axis
                         ' found above, starting at startpunkty and startpunktx.
-                        schraegaufTeil(PartCompDef, tg, AuslaufCollection, profilSketch, selobj, colFE, oworkaxis, startpunkty, startpunktx)
+                        schraegaufTeil(PartCompDef, tg, AuslaufCollection, profilSketch, selobj, colFE, oworkaxis, startpunktx, startpunkty)
                     End If
                 End If
 
