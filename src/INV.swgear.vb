@@ -17,7 +17,7 @@ Partial Module INV
         Dim wz_total As Integer
         Dim da As Double
         Dim neuerRohling As Boolean
-        Dim kreishelp As Integer
+        Dim dkAnzahl As Integer
         Dim kreise As Integer
         Dim ebenenIndex As Integer
         Dim antwort As Integer
@@ -68,7 +68,7 @@ Partial Module INV
         Dim zirkular1 As CircularPatternFeature = Nothing
         Dim auswahl As Object = Nothing
         Dim schraegungsrichtung As Short
-        Dim helpstr As String = ""
+        Dim berechnungsTyp As String = ""
         Dim beta As Double = -1
         Dim tmp_dk As Double = 0
         Dim tmp_di As Double = 0
@@ -179,11 +179,11 @@ Partial Module INV
                                 oXml.LoadXml(wertGWJeA)
                                 oNodelist = oXml.GetElementsByTagName("Calculation")
                                 If oNodelist(0) IsNot Nothing Then
-                                    helpstr = oNodelist(0).Attributes.GetNamedItem("type").Value
+                                    berechnungsTyp = oNodelist(0).Attributes.GetNamedItem("type").Value
                                 End If
                                 ' Only GearPair and PlanetaryGearTrain data qualifies for changing
                                 ' an existing gear.
-                                If helpstr = "GearPair" Or helpstr = "PlanetaryGearTrain" Then
+                                If berechnungsTyp = "GearPair" Or berechnungsTyp = "PlanetaryGearTrain" Then
                                     oNodelist = oXml.GetElementsByTagName("Geometrie")
                                     If oNodelist(0) IsNot Nothing Then
                                         ' If the XML has no Geometrie node, beta stays -1 and is
@@ -197,16 +197,16 @@ Partial Module INV
                                         PartCompDef = invpart.ComponentDefinition
                                         PlanarSketches = PartCompDef.Sketches
                                         ' Every sketch is scanned for the named blank parameters.
-                                        ' kreishelp counts the dk diameters, and when several are
+                                        ' dkAnzahl counts the dk diameters, and when several are
                                         ' found the last value found wins.
-                                        kreishelp = 0
+                                        dkAnzahl = 0
                                         For Each sketchItem In PlanarSketches
                                             For j As Integer = 1 To sketchItem.DimensionConstraints.Count
                                                 dimconstraint = sketchItem.DimensionConstraints.Item(j)
                                                 inputparam = dimconstraint.Parameter
                                                 If inputparam.Name = sketchItem.Name & "_eA_dk" Then
                                                     tmp_dk = inputparam.Value
-                                                    kreishelp = kreishelp + 1
+                                                    dkAnzahl = dkAnzahl + 1
                                                 ElseIf inputparam.Name = sketchItem.Name & "_eA_di" Then
                                                     tmp_di = inputparam.Value
                                                 End If
@@ -215,7 +215,7 @@ Partial Module INV
                                         ' The existing blank is changed only when exactly one
                                         ' named outer diameter exists and it is not zero. Every
                                         ' other case builds the gear in a new part.
-                                        If tmp_dk <> 0 And kreishelp = 1 Then
+                                        If tmp_dk <> 0 And dkAnzahl = 1 Then
                                             ' And binds tighter than Or, so this reads (di > dk
                                             ' with z < 0) or (di <= dk with z > 0). A blank
                                             ' without a bore leaves tmp_di at 0, which fits a
