@@ -13,11 +13,11 @@ Partial Module INV
     ''' </summary>
     Public Sub swgear()
 
-        Dim i As Integer
+        Dim savedConnectionType As Integer
         Dim wz_total As Integer
         Dim da As Double
-        Dim lk As Boolean
-        Dim kreishelp As Integer
+        Dim neuerRohling As Boolean
+        Dim dkAnzahl As Integer
         Dim kreise As Integer
         Dim ebenenIndex As Integer
         Dim antwort As Integer
@@ -50,14 +50,14 @@ Partial Module INV
         Dim colFA As Object = Nothing
         Dim AuslaufRotationAnfang As Object = Nothing
         Dim AuslaufRotationEnde As Object = Nothing
-        Dim oworkaxis_ As Object = Nothing
+        Dim oView As Object = Nothing
         Dim oCamera As Object = Nothing
         Dim oAttributeSets As AttributeSets = Nothing
         Dim oAttributeSet As AttributeSet = Nothing
         Dim attribut As Inventor.Attribute = Nothing
         Dim oXml As System.Xml.XmlDocument = Nothing
         Dim oNodelist As System.Xml.XmlNodeList = Nothing
-        Dim swOptions As Point2d = Nothing
+        Dim textPoint As Point2d = Nothing
         Dim Dimension As DiameterDimConstraint = Nothing
         Dim wertGWJeA As String
         Dim inputparam As Parameter = Nothing
@@ -68,7 +68,7 @@ Partial Module INV
         Dim zirkular1 As CircularPatternFeature = Nothing
         Dim auswahl As Object = Nothing
         Dim schraegungsrichtung As Short
-        Dim helpstr As String = ""
+        Dim berechnungsTyp As String = ""
         Dim beta As Double = -1
         Dim tmp_dk As Double = 0
         Dim tmp_di As Double = 0
@@ -79,18 +79,18 @@ Partial Module INV
         Dim sketchItem As Inventor.PlanarSketch
         Dim messageGE As frmMessageGE
         Dim planepoint As Inventor.Point
-        Dim comb As Object
+        Dim oFace As Object
 
-        If InvApp Is Nothing = False Then
+        If InvApp IsNot Nothing Then
             InvApp.Visible = True
         Else
             MsgBox(lang.getText("msg_swnotfound"), MsgBoxStyle.OkOnly, msgboxHeadline)
             Exit Sub
         End If
-        ' A helical gear runs with connectionType forced to 0. The old value is kept in i, and
-        ' Beginn puts it back from i, so i must not be reused for anything else in this routine.
+        ' A helical gear runs with connectionType forced to 0. The old value is kept in
+        ' savedConnectionType, and Beginn puts it back from there.
         If gear.beta <> 0 Then
-            i = connectionType
+            savedConnectionType = connectionType
             connectionType = 0
         End If
         Try
@@ -116,7 +116,7 @@ Partial Module INV
             auslauf2 = 0
             auslaufAnfang = False
             auslaufEnde = False
-            lk = False
+            neuerRohling = False
             kantenarray = InvApp.TransientObjects.CreateEdgeCollection
             If InvApp.ActiveDocumentType = DocumentTypeEnum.kPartDocumentObject Then
                 invpart = InvApp.ActiveDocument
@@ -148,7 +148,7 @@ Partial Module INV
                             End If
                         End If
 
-                        If selobj Is Nothing = False Then
+                        If selobj IsNot Nothing Then
                             If bfrmOffset = False Then
                                 offsetDialog = New frmOffset
                                 offsetDialog.ShowDialog()
@@ -169,7 +169,7 @@ Partial Module INV
 
                         End Try
                         If Not oAttributeSet Is Nothing Then
-                            If oAttributeSet.Item("GWJeA") Is Nothing = False Then
+                            If oAttributeSet.Item("GWJeA") IsNot Nothing Then
                                 attribut = oAttributeSet.Item("GWJeA")
                                 wertGWJeA = attribut.Value
                                 oXml = New System.Xml.XmlDocument
@@ -178,14 +178,14 @@ Partial Module INV
                                 oXml.XmlResolver = Nothing
                                 oXml.LoadXml(wertGWJeA)
                                 oNodelist = oXml.GetElementsByTagName("Calculation")
-                                If oNodelist(0) Is Nothing = False Then
-                                    helpstr = oNodelist(0).Attributes.GetNamedItem("type").Value
+                                If oNodelist(0) IsNot Nothing Then
+                                    berechnungsTyp = oNodelist(0).Attributes.GetNamedItem("type").Value
                                 End If
                                 ' Only GearPair and PlanetaryGearTrain data qualifies for changing
                                 ' an existing gear.
-                                If helpstr = "GearPair" Or helpstr = "PlanetaryGearTrain" Then
+                                If berechnungsTyp = "GearPair" Or berechnungsTyp = "PlanetaryGearTrain" Then
                                     oNodelist = oXml.GetElementsByTagName("Geometrie")
-                                    If oNodelist(0) Is Nothing = False Then
+                                    If oNodelist(0) IsNot Nothing Then
                                         ' If the XML has no Geometrie node, beta stays -1 and is
                                         ' treated as helical. The attribute text becomes a Double
                                         ' through implicit conversion with the current culture.
@@ -197,16 +197,16 @@ Partial Module INV
                                         PartCompDef = invpart.ComponentDefinition
                                         PlanarSketches = PartCompDef.Sketches
                                         ' Every sketch is scanned for the named blank parameters.
-                                        ' kreishelp counts the dk diameters, and when several are
+                                        ' dkAnzahl counts the dk diameters, and when several are
                                         ' found the last value found wins.
-                                        kreishelp = 0
+                                        dkAnzahl = 0
                                         For Each sketchItem In PlanarSketches
                                             For j As Integer = 1 To sketchItem.DimensionConstraints.Count
                                                 dimconstraint = sketchItem.DimensionConstraints.Item(j)
                                                 inputparam = dimconstraint.Parameter
                                                 If inputparam.Name = sketchItem.Name & "_eA_dk" Then
                                                     tmp_dk = inputparam.Value
-                                                    kreishelp = kreishelp + 1
+                                                    dkAnzahl = dkAnzahl + 1
                                                 ElseIf inputparam.Name = sketchItem.Name & "_eA_di" Then
                                                     tmp_di = inputparam.Value
                                                 End If
@@ -215,7 +215,7 @@ Partial Module INV
                                         ' The existing blank is changed only when exactly one
                                         ' named outer diameter exists and it is not zero. Every
                                         ' other case builds the gear in a new part.
-                                        If tmp_dk <> 0 And kreishelp = 1 Then
+                                        If tmp_dk <> 0 And dkAnzahl = 1 Then
                                             ' And binds tighter than Or, so this reads (di > dk
                                             ' with z < 0) or (di <= dk with z > 0). A blank
                                             ' without a bore leaves tmp_di at 0, which fits a
@@ -226,8 +226,8 @@ Partial Module INV
                                                     auswahl = oSelSet.Item(1)
                                                     Call swgearChange(InvApp, invpart, auswahl)
                                                     Call savedatatoCAD(InvApp, invpart, auswahl, gear.XML_Data)
-                                                    oworkaxis_ = InvApp.ActiveView
-                                                    oCamera = oworkaxis_.Camera
+                                                    oView = InvApp.ActiveView
+                                                    oCamera = oView.Camera
                                                     oCamera.ViewOrientationType = ViewOrientationTypeEnum.kIsoTopLeftViewOrientation
                                                     oCamera.Apply()
                                                     InvApp.ActiveView.Fit(True)
@@ -266,7 +266,7 @@ Partial Module INV
                     ' Option Strict Off, Count is read as a Boolean, so any nonzero count counts
                     ' as having features.
                     PartCompDef = invpart.ComponentDefinition
-                    If PartCompDef Is Nothing = False Then
+                    If PartCompDef IsNot Nothing Then
                         If PartCompDef.Features.Count Then
                             invpart = InvApp.Documents.Add(DocumentTypeEnum.kPartDocumentObject, InvApp.GetTemplateFile(DocumentTypeEnum.kPartDocumentObject))
                         End If
@@ -289,7 +289,7 @@ Partial Module INV
                 messageGE.Dispose()
             End If
             If selobj Is Nothing Then
-                lk = True
+                neuerRohling = True
                 If InvApp.SoftwareVersion.Major > 11 Then
                     ' An open sketch is closed first. The blank goes on the third origin work
                     ' plane, since the teeth are patterned about the Z axis.
@@ -310,8 +310,8 @@ Partial Module INV
                 da = Abs(gear.d_a + gear.A_da_userDefined / 1000)
                 kreise = 1
                 aussendurchmesser = Sketch_New_1.SketchCircles.AddByCenterRadius(tg.CreatePoint2d(0, 0), da / 20)
-                swOptions = tg.CreatePoint2d((da / 20), (da / 20))
-                Dimension = Sketch_New_1.DimensionConstraints.AddDiameter(aussendurchmesser, swOptions)
+                textPoint = tg.CreatePoint2d((da / 20), (da / 20))
+                Dimension = Sketch_New_1.DimensionConstraints.AddDiameter(aussendurchmesser, textPoint)
                 inputparam = Dimension.Parameter
                 tmp_sk_name = Sketch_New_1.Name
                 tmp_sk_name = tmp_sk_name.Replace(" ", "")
@@ -327,8 +327,8 @@ Partial Module INV
                 If gear.z < 0 Then
                     bohrung = Sketch_New_1.SketchCircles.AddByCenterRadius(tg.CreatePoint2d(0, 0), System.Math.Abs(gear.Innendurchmesser) / 20)
                     kreise = 2
-                    swOptions = tg.CreatePoint2d((gear.Innendurchmesser / 20), (gear.Innendurchmesser / 20))
-                    Dimension = Sketch_New_1.DimensionConstraints.AddDiameter(bohrung, swOptions)
+                    textPoint = tg.CreatePoint2d((gear.Innendurchmesser / 20), (gear.Innendurchmesser / 20))
+                    Dimension = Sketch_New_1.DimensionConstraints.AddDiameter(bohrung, textPoint)
                     inputparam = Dimension.Parameter
                     tmp_sk_name = Sketch_New_1.Name
                     tmp_sk_name = tmp_sk_name.Replace(" ", "")
@@ -338,8 +338,8 @@ Partial Module INV
                 If gear.Innendurchmesser <> 0 And gear.z > 0 Then
                     bohrung = Sketch_New_1.SketchCircles.AddByCenterRadius(tg.CreatePoint2d(0, 0), System.Math.Abs(gear.Innendurchmesser) / 20)
                     kreise = 2
-                    swOptions = tg.CreatePoint2d((gear.Innendurchmesser / 20), (gear.Innendurchmesser / 20))
-                    Dimension = Sketch_New_1.DimensionConstraints.AddDiameter(bohrung, swOptions)
+                    textPoint = tg.CreatePoint2d((gear.Innendurchmesser / 20), (gear.Innendurchmesser / 20))
+                    Dimension = Sketch_New_1.DimensionConstraints.AddDiameter(bohrung, textPoint)
                     inputparam = Dimension.Parameter
                     tmp_sk_name = Sketch_New_1.Name
                     tmp_sk_name = tmp_sk_name.Replace(" ", "")
@@ -360,20 +360,20 @@ Partial Module INV
                 inputparam.Name = tmp_sk_name & "_eA_lw"
 
                 If kreise = 1 Then
-                    For Each comb In extrude1.Faces
-                        If comb.Edges.Count = 1 Then
-                            kantenarray.Add(comb.Edges(1))
+                    For Each oFace In extrude1.Faces
+                        If oFace.Edges.Count = 1 Then
+                            kantenarray.Add(oFace.Edges(1))
                         End If
 
                     Next
                 End If
                 If kreise = 2 Then
-                    For Each comb In extrude1.Faces
-                        If comb.Edges.Count = 2 And comb.SurfaceType = SurfaceTypeEnum.kPlaneSurface Then
+                    For Each oFace In extrude1.Faces
+                        If oFace.Edges.Count = 2 And oFace.SurfaceType = SurfaceTypeEnum.kPlaneSurface Then
                             If gear.z > 0 Then
-                                kantenarray.Add(comb.Edges(2))
+                                kantenarray.Add(oFace.Edges(2))
                             Else
-                                kantenarray.Add(comb.Edges(1))
+                                kantenarray.Add(oFace.Edges(1))
                             End If
 
                         End If
@@ -388,7 +388,7 @@ Partial Module INV
             End If
 
             'Welle/Nabe bei Zylinderrad
-            If selobj Is Nothing = False Then
+            If selobj IsNot Nothing Then
                 startpunkty = 0
                 startpunktx = 0
                 ' Only a face whose normal lies on a model axis gets a work axis. startpunktx and
@@ -403,8 +403,8 @@ Partial Module INV
                                 planepoint = selobj.Edges(kantenNr).Geometry.Center
                             End If
                         Next
-                        startpunkty = planepoint.Y
-                        startpunktx = planepoint.Z
+                        startpunktx = planepoint.Y
+                        startpunkty = planepoint.Z
                         oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, tg.CreateUnitVector(selobj.Geometry.Normal.x, selobj.Geometry.Normal.y, selobj.Geometry.Normal.z), True)
                     End If
 
@@ -415,8 +415,8 @@ Partial Module INV
                                 planepoint = selobj.Edges(kantenNr).Geometry.Center
                             End If
                         Next
-                        startpunkty = planepoint.X
-                        startpunktx = planepoint.Z
+                        startpunktx = planepoint.X
+                        startpunkty = planepoint.Z
                         oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, tg.CreateUnitVector(selobj.Geometry.Normal.x, selobj.Geometry.Normal.y, selobj.Geometry.Normal.z), True)
                     End If
 
@@ -427,23 +427,23 @@ Partial Module INV
                                 planepoint = selobj.Edges(kantenNr).Geometry.Center
                             End If
                         Next
-                        startpunkty = planepoint.X
-                        startpunktx = planepoint.Y
+                        startpunktx = planepoint.X
+                        startpunkty = planepoint.Y
                         oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, tg.CreateUnitVector(selobj.Geometry.Normal.x, selobj.Geometry.Normal.y, selobj.Geometry.Normal.z), True)
                     End If
                 ElseIf TypeOf selobj Is WorkPlane Then
                     planepoint = selobj.Plane.RootPoint
                     If Abs(selobj.Plane.Normal.x) = 1 Then
-                        startpunkty = planepoint.Y
-                        startpunktx = planepoint.Z
+                        startpunktx = planepoint.Y
+                        startpunkty = planepoint.Z
                     End If
                     If Abs(selobj.Plane.Normal.y) = 1 Then
-                        startpunkty = planepoint.X
-                        startpunktx = planepoint.Z
+                        startpunktx = planepoint.X
+                        startpunkty = planepoint.Z
                     End If
                     If Abs(selobj.Plane.Normal.z) = 1 Then
-                        startpunkty = planepoint.X
-                        startpunktx = planepoint.Y
+                        startpunktx = planepoint.X
+                        startpunkty = planepoint.Y
                     End If
                     oworkaxis = PartCompDef.WorkAxes.AddFixed(planepoint, selobj.Plane.Normal, True)
                 End If
@@ -586,7 +586,7 @@ Partial Module INV
                         End If
                     End If
                 Else
-                    If lk = True Then
+                    If neuerRohling = True Then
                         ' bf is p_x·|z| converted to cm. A coil of drehungen turns over hoehe
                         ' therefore has a pitch of exactly bf. For example, p_x 40, z 25 and b 25
                         ' give bf 100, hoehe 2.5 and 0.025 turns, which is 9° of twist.
@@ -604,11 +604,10 @@ Partial Module INV
                     Else
                         ' On a selected face or plane, the helical cut is built about the axis
                         ' found above, starting at startpunkty and startpunktx.
-                        schraegaufTeil(PartCompDef, tg, AuslaufCollection, profilSketch, selobj, colFE, oworkaxis, startpunkty, startpunktx)
+                        schraegaufTeil(PartCompDef, tg, AuslaufCollection, profilSketch, selobj, colFE, oworkaxis, startpunktx, startpunkty)
                     End If
                 End If
 
-                Dim augle As Object = 47361
                 ' For a blank built here, the pattern uses the same third work axis as the blank
                 ' and the coil.
                 If selobj Is Nothing Then
@@ -619,9 +618,9 @@ Partial Module INV
                 ' apart. For example, z 20 and toothCount 3 give 4 copies over 3·2π/20 = 0.942
                 ' rad.
                 If System.Math.Abs(gear.z) = wz_total Or useToothCount = False Then
-                    zirkular1 = PartCompDef.Features.CircularPatternFeatures.Add(AuslaufCollection, oworkaxis, True, System.Math.Abs(gear.z), 2 * Pi(), True, augle)
+                    zirkular1 = PartCompDef.Features.CircularPatternFeatures.Add(AuslaufCollection, oworkaxis, True, System.Math.Abs(gear.z), 2 * Pi(), True, PatternComputeTypeEnum.kIdenticalCompute)
                 Else
-                    zirkular1 = PartCompDef.Features.CircularPatternFeatures.Add(AuslaufCollection, oworkaxis, True, System.Math.Abs(wz_total), 2 * Pi() / System.Math.Abs(gear.z) * (wz_total - 1), True, augle)
+                    zirkular1 = PartCompDef.Features.CircularPatternFeatures.Add(AuslaufCollection, oworkaxis, True, System.Math.Abs(wz_total), 2 * Pi() / System.Math.Abs(gear.z) * (wz_total - 1), True, PatternComputeTypeEnum.kIdenticalCompute)
                 End If
                 FeatureDimensions = zirkular1.FeatureDimensions
                 ' Item(2) is named as the count and Item(1) as the angle. Both names depend on
@@ -651,8 +650,8 @@ Partial Module INV
             ' back from a selected extrude or coil feature.
             savedatatoCAD(InvApp, invpart, colFE, gear.XML_Data)
 
-            oworkaxis_ = InvApp.ActiveView                                                              'Ansicht ändern
-            oCamera = oworkaxis_.Camera
+            oView = InvApp.ActiveView                                                              'Ansicht ändern
+            oCamera = oView.Camera
             oCamera.ViewOrientationType = ViewOrientationTypeEnum.kIsoTopLeftViewOrientation
             oCamera.Apply()
             InvApp.ActiveView.Fit(True)
@@ -670,229 +669,229 @@ Partial Module INV
 ' documents and features stay in Inventor.
 Beginn:
         If gear.beta <> 0 Then
-            connectionType = i
+            connectionType = savedConnectionType
         End If
-        If invpart Is Nothing = False Then
+        If invpart IsNot Nothing Then
             Marshal.ReleaseComObject(invpart)
             invpart = Nothing
         End If
-        If selobj Is Nothing = False Then
+        If selobj IsNot Nothing Then
             Marshal.ReleaseComObject(selobj)
             selobj = Nothing
         End If
 
-        If PartCompDef Is Nothing = False Then
+        If PartCompDef IsNot Nothing Then
             Marshal.ReleaseComObject(PartCompDef)
             PartCompDef = Nothing
         End If
 
-        If tg Is Nothing = False Then
+        If tg IsNot Nothing Then
             Marshal.ReleaseComObject(tg)
             tg = Nothing
         End If
 
-        If Sketch_New_1 Is Nothing = False Then
+        If Sketch_New_1 IsNot Nothing Then
             Marshal.ReleaseComObject(Sketch_New_1)
             Sketch_New_1 = Nothing
         End If
-        If profilSketch Is Nothing = False Then
+        If profilSketch IsNot Nothing Then
             Marshal.ReleaseComObject(profilSketch)
             profilSketch = Nothing
         End If
-        If auslaufSketchAnfang Is Nothing = False Then
+        If auslaufSketchAnfang IsNot Nothing Then
             Marshal.ReleaseComObject(auslaufSketchAnfang)
             auslaufSketchAnfang = Nothing
         End If
-        If auslaufSketchEnde Is Nothing = False Then
+        If auslaufSketchEnde IsNot Nothing Then
             Marshal.ReleaseComObject(auslaufSketchEnde)
             auslaufSketchEnde = Nothing
         End If
 
-        If aussendurchmesser Is Nothing = False Then
+        If aussendurchmesser IsNot Nothing Then
             Marshal.ReleaseComObject(aussendurchmesser)
             aussendurchmesser = Nothing
         End If
-        If bohrung Is Nothing = False Then
+        If bohrung IsNot Nothing Then
             Marshal.ReleaseComObject(bohrung)
             bohrung = Nothing
         End If
-        If extrude1 Is Nothing = False Then
+        If extrude1 IsNot Nothing Then
             Marshal.ReleaseComObject(extrude1)
             extrude1 = Nothing
         End If
-        If oworkaxis Is Nothing = False Then
+        If oworkaxis IsNot Nothing Then
             Marshal.ReleaseComObject(oworkaxis)
             oworkaxis = Nothing
         End If
 
-        If colFE Is Nothing = False Then
+        If colFE IsNot Nothing Then
             Marshal.ReleaseComObject(colFE)
             colFE = Nothing
         End If
-        If colFA Is Nothing = False Then
+        If colFA IsNot Nothing Then
             Marshal.ReleaseComObject(colFA)
             colFA = Nothing
         End If
-        If AuslaufRotationAnfang Is Nothing = False Then
+        If AuslaufRotationAnfang IsNot Nothing Then
             Marshal.ReleaseComObject(AuslaufRotationAnfang)
             AuslaufRotationAnfang = Nothing
         End If
-        If AuslaufRotationEnde Is Nothing = False Then
+        If AuslaufRotationEnde IsNot Nothing Then
             Marshal.ReleaseComObject(AuslaufRotationEnde)
             AuslaufRotationEnde = Nothing
         End If
-        If oworkaxis_ Is Nothing = False Then
-            Marshal.ReleaseComObject(oworkaxis_)
-            oworkaxis_ = Nothing
+        If oView IsNot Nothing Then
+            Marshal.ReleaseComObject(oView)
+            oView = Nothing
         End If
-        If oCamera Is Nothing = False Then
+        If oCamera IsNot Nothing Then
             Marshal.ReleaseComObject(oCamera)
             oCamera = Nothing
         End If
 
 
-        If kantenarray Is Nothing = False Then
+        If kantenarray IsNot Nothing Then
             For count As Integer = 1 To kantenarray.Count
-                If kantenarray.Item(count) Is Nothing = False Then
+                If kantenarray.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(kantenarray.Item(count))
                 End If
             Next
             kantenarray = Nothing
         End If
 
-        If oSelSet Is Nothing = False Then
+        If oSelSet IsNot Nothing Then
             For count As Integer = 1 To oSelSet.Count
-                If oSelSet.Item(count) Is Nothing = False Then
+                If oSelSet.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(oSelSet.Item(count))
                 End If
             Next
             oSelSet = Nothing
         End If
 
-        If kreisbogen_profil Is Nothing = False Then
+        If kreisbogen_profil IsNot Nothing Then
             For count As Integer = 1 To kreisbogen_profil.Count
-                If kreisbogen_profil.Item(count) Is Nothing = False Then
+                If kreisbogen_profil.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(kreisbogen_profil.Item(count))
                 End If
             Next
             kreisbogen_profil = Nothing
         End If
-        If zahnProfil Is Nothing = False Then
+        If zahnProfil IsNot Nothing Then
             For count As Integer = 1 To zahnProfil.Count
-                If zahnProfil.Item(count) Is Nothing = False Then
+                If zahnProfil.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(zahnProfil.Item(count))
                 End If
             Next
             zahnProfil = Nothing
         End If
-        If splinearray Is Nothing = False Then
+        If splinearray IsNot Nothing Then
             For count As Integer = 0 To splinearray.Length - 1
-                If splinearray(count) Is Nothing = False Then
+                If splinearray(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(splinearray(count))
                 End If
             Next
             splinearray = Nothing
         End If
-        If geradearray Is Nothing = False Then
+        If geradearray IsNot Nothing Then
             For count As Integer = 0 To geradearray.Length - 1
-                If geradearray(count) Is Nothing = False Then
+                If geradearray(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(geradearray(count))
                 End If
             Next
             geradearray = Nothing
         End If
-        If boegenarray Is Nothing = False Then
+        If boegenarray IsNot Nothing Then
             For count As Integer = 0 To boegenarray.Length - 1
-                If boegenarray(count) Is Nothing = False Then
+                If boegenarray(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(boegenarray(count))
                 End If
             Next
             boegenarray = Nothing
         End If
-        If profilAnfang Is Nothing = False Then
+        If profilAnfang IsNot Nothing Then
             For count As Integer = 1 To profilAnfang.Count
-                If profilAnfang.Item(count) Is Nothing = False Then
+                If profilAnfang.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(profilAnfang.Item(count))
                 End If
             Next
             profilAnfang = Nothing
         End If
-        If profilEnde Is Nothing = False Then
+        If profilEnde IsNot Nothing Then
             For count As Integer = 1 To profilEnde.Count
-                If profilEnde.Item(count) Is Nothing = False Then
+                If profilEnde.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(profilEnde.Item(count))
                 End If
             Next
             profilEnde = Nothing
         End If
 
-        If AuslaufCollection Is Nothing = False Then
+        If AuslaufCollection IsNot Nothing Then
             For count As Integer = 1 To AuslaufCollection.Count
-                If AuslaufCollection.Item(count) Is Nothing = False Then
+                If AuslaufCollection.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(AuslaufCollection.Item(count))
                 End If
             Next
             AuslaufCollection = Nothing
         End If
-        If col Is Nothing = False Then
+        If col IsNot Nothing Then
             For count As Integer = 1 To col.Count
-                If col.Item(count) Is Nothing = False Then
+                If col.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(col.Item(count))
                 End If
             Next
             col = Nothing
         End If
-        If oSketchPoints Is Nothing = False Then
+        If oSketchPoints IsNot Nothing Then
             For count As Integer = 1 To oSketchPoints.Count
-                If oSketchPoints.Item(count) Is Nothing = False Then
+                If oSketchPoints.Item(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(oSketchPoints.Item(count))
                 End If
             Next
             oSketchPoints = Nothing
         End If
-        If punkte Is Nothing = False Then
+        If punkte IsNot Nothing Then
             For count As Integer = 0 To punkte.Length - 1
-                If punkte(count) Is Nothing = False Then
+                If punkte(count) IsNot Nothing Then
                     Marshal.ReleaseComObject(punkte(count))
                     punkte(count) = Nothing
                 End If
             Next
             punkte = Nothing
         End If
-        If swOptions Is Nothing = False Then
-            Marshal.ReleaseComObject(swOptions)
-            swOptions = Nothing
+        If textPoint IsNot Nothing Then
+            Marshal.ReleaseComObject(textPoint)
+            textPoint = Nothing
         End If
-        If Dimension Is Nothing = False Then
+        If Dimension IsNot Nothing Then
             Marshal.ReleaseComObject(Dimension)
             Dimension = Nothing
         End If
-        If inputparam Is Nothing = False Then
+        If inputparam IsNot Nothing Then
             Marshal.ReleaseComObject(inputparam)
             inputparam = Nothing
         End If
-        If FeatureDimensions Is Nothing = False Then
+        If FeatureDimensions IsNot Nothing Then
             Marshal.ReleaseComObject(FeatureDimensions)
             FeatureDimensions = Nothing
         End If
-        If FeatureDimension Is Nothing = False Then
+        If FeatureDimension IsNot Nothing Then
             Marshal.ReleaseComObject(FeatureDimension)
             FeatureDimension = Nothing
         End If
 
-        If PlanarSketches Is Nothing = False Then
+        If PlanarSketches IsNot Nothing Then
             Marshal.ReleaseComObject(PlanarSketches)
             PlanarSketches = Nothing
         End If
-        If dimconstraint Is Nothing = False Then
+        If dimconstraint IsNot Nothing Then
             Marshal.ReleaseComObject(dimconstraint)
             dimconstraint = Nothing
         End If
-        If zirkular1 Is Nothing = False Then
+        If zirkular1 IsNot Nothing Then
             Marshal.ReleaseComObject(zirkular1)
             zirkular1 = Nothing
         End If
-        If auswahl Is Nothing = False Then
+        If auswahl IsNot Nothing Then
             Marshal.ReleaseComObject(auswahl)
             auswahl = Nothing
         End If
