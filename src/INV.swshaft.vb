@@ -33,7 +33,7 @@ Partial Module INV
         ' Set from swShaftChange. False means the in-place update did not happen and a new part
         ' gets built.
         Dim nextValFile As Boolean = False
-        Dim ShaftSketch As PartComponentDefinition = Nothing
+        Dim partCompDef As PartComponentDefinition = Nothing
         Dim shaftRevolve As Inventor.RevolveFeature = Nothing
         Dim Selection As SelectSet = Nothing
         Dim transGeom As TransientGeometry = Nothing
@@ -43,7 +43,7 @@ Partial Module INV
         Dim SketchPointList() As SketchPoint = Nothing
         Dim ProfilSS As Profile = Nothing
         Dim axis As SketchLine = Nothing
-        Dim SSDoc As PlanarSketch = Nothing
+        Dim shaftSketch As PlanarSketch = Nothing
 
         Dim oV As Object = Nothing
         Dim oCam As Object = Nothing
@@ -226,9 +226,9 @@ Partial Module INV
 
                 ' An empty active part is reused. A part that already has features gets a new
                 ' document, so the join revolve does not merge into an existing solid.
-                ShaftSketch = invPartDoc.ComponentDefinition
-                If Not ShaftSketch Is Nothing Then
-                    If ShaftSketch.Features.Count <> 0 Then
+                partCompDef = invPartDoc.ComponentDefinition
+                If Not partCompDef Is Nothing Then
+                    If partCompDef.Features.Count <> 0 Then
                         invPartDoc = InvApp.Documents.Add(DocumentTypeEnum.kPartDocumentObject, InvApp.GetTemplateFile(DocumentTypeEnum.kPartDocumentObject, SystemOfMeasureEnum.kDefaultSystemOfMeasure, DraftingStandardEnum.kDefault_DraftingStandard), True)
 
 
@@ -247,20 +247,20 @@ Partial Module INV
 
 
         transGeom = InvApp.TransientGeometry
-        ShaftSketch = invPartDoc.ComponentDefinition
+        partCompDef = invPartDoc.ComponentDefinition
         ' On these versions a sketch may already be open for editing. That sketch is taken as the
         ' shaft sketch after leaving edit mode, instead of adding another one.
         If InvApp.SoftwareVersion.Major > 11 Then
             If TypeOf InvApp.ActiveEditObject Is Sketch Then
-                SSDoc = InvApp.ActiveEditObject
-                SSDoc.ExitEdit()
+                shaftSketch = InvApp.ActiveEditObject
+                shaftSketch.ExitEdit()
             Else
                 ' Sketches on the third origin work plane of the part.
-                SSDoc = ShaftSketch.Sketches.Add(invPartDoc.ComponentDefinition.WorkPlanes.Item(3), False)
+                shaftSketch = partCompDef.Sketches.Add(invPartDoc.ComponentDefinition.WorkPlanes.Item(3), False)
 
             End If
         Else
-            SSDoc = ShaftSketch.Sketches.Add(invPartDoc.ComponentDefinition.WorkPlanes.Item(3), False)
+            shaftSketch = partCompDef.Sketches.Add(invPartDoc.ComponentDefinition.WorkPlanes.Item(3), False)
 
         End If
         ' Starts with an empty Segmente root. makeSkizzeWelle fills it, and makeBohrung and
@@ -269,9 +269,9 @@ Partial Module INV
         xmlall.LoadXml("<?xml version=""1.0"" encoding=""ISO-8859-1""?><Segmente/>")
         ' ProfilSS and axis are Nothing before this call. The revolve below depends on this call
         ' supplying both.
-        makeSkizzeWelle(SSDoc, ProfilSS, axis, xmlall)
+        makeSkizzeWelle(shaftSketch, ProfilSS, axis, xmlall)
         ' AddFull revolves the profile a full turn around the axis line.
-        shaftRevolve = ShaftSketch.Features.RevolveFeatures.AddFull(ProfilSS, axis, PartFeatureOperationEnum.kJoinOperation)
+        shaftRevolve = partCompDef.Features.RevolveFeatures.AddFull(ProfilSS, axis, PartFeatureOperationEnum.kJoinOperation)
         ' Bores are added only after the revolved body exists.
         makeBohrung(invPartDoc, xmlall)
 
@@ -300,9 +300,9 @@ Partial Module INV
             invPartDoc = Nothing
         End If
 
-        If Not ShaftSketch Is Nothing Then
-            Marshal.ReleaseComObject(ShaftSketch)
-            ShaftSketch = Nothing
+        If Not partCompDef Is Nothing Then
+            Marshal.ReleaseComObject(partCompDef)
+            partCompDef = Nothing
         End If
 
         If Not Selection Is Nothing Then
@@ -315,9 +315,9 @@ Partial Module INV
             transGeom = Nothing
         End If
 
-        If Not SSDoc Is Nothing Then
-            Marshal.ReleaseComObject(SSDoc)
-            SSDoc = Nothing
+        If Not shaftSketch Is Nothing Then
+            Marshal.ReleaseComObject(shaftSketch)
+            shaftSketch = Nothing
         End If
 
         If Not SketchPoints Is Nothing Then
@@ -436,9 +436,9 @@ ende:
             invPartDoc = Nothing
         End If
 
-        If Not ShaftSketch Is Nothing Then
-            Marshal.ReleaseComObject(ShaftSketch)
-            ShaftSketch = Nothing
+        If Not partCompDef Is Nothing Then
+            Marshal.ReleaseComObject(partCompDef)
+            partCompDef = Nothing
         End If
 
         If Not Selection Is Nothing Then
@@ -451,9 +451,9 @@ ende:
             transGeom = Nothing
         End If
 
-        If Not SSDoc Is Nothing Then
-            Marshal.ReleaseComObject(SSDoc)
-            SSDoc = Nothing
+        If Not shaftSketch Is Nothing Then
+            Marshal.ReleaseComObject(shaftSketch)
+            shaftSketch = Nothing
         End If
 
         If Not SketchPoints Is Nothing Then
