@@ -32,7 +32,7 @@ Partial Module INV
         Dim invPartDoc As PartDocument = Nothing
         ' Set from swShaftChange. False means the in-place update did not happen and a new part
         ' gets built.
-        Dim nextValFile As Boolean = False
+        Dim shaftChanged As Boolean = False
         Dim partCompDef As PartComponentDefinition = Nothing
         Dim shaftRevolve As Inventor.RevolveFeature = Nothing
         Dim Selection As SelectSet = Nothing
@@ -171,8 +171,8 @@ Partial Module INV
                                         ' Nothing here rather than arrays of zeros.
                                         segarr2 = Nothing
                                     End If
-                                    nextValFile = swShaftChange(InvApp, revolvetemp, segarr1, segarr2)
-                                    If nextValFile = True Then
+                                    shaftChanged = swShaftChange(InvApp, revolvetemp, segarr1, segarr2)
+                                    If shaftChanged Then
 
                                         ' The update path stores only the calculation data. The
                                         ' line XML is written only when a new shaft is built.
