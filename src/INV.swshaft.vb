@@ -116,10 +116,10 @@ Partial Module INV
                                 shaftCalcType = n(0).Attributes.GetNamedItem("type").Value
                             End If
                             If shaftCalcType = "Shaft" Then
-                                ' Style 4 is Yes/No, and 6 is the Yes result. Any other answer
+                                ' Any answer other than Yes
                                 ' builds a new part instead of changing the selected one.
-                                answer = MsgBox(lang.getText("txt_bauteil_anpassen"), 4, msgboxHeadline)
-                                If answer = 6 Then
+                                answer = MsgBox(lang.getText("txt_bauteil_anpassen"), MsgBoxStyle.YesNo, msgboxHeadline)
+                                If answer = MsgBoxResult.Yes Then
                                     ' The new lengths and diameters come from the calculation just read.
                                     xmldoc = shaft.XML_Data
                                     n = xmldoc.GetElementsByTagName("Segment")
