@@ -101,9 +101,9 @@ Partial Module INV
                     ' Normal error handling resumes right after the lookup so later failures still
                     ' reach ErrorLabel.
                     On Error GoTo ErrorLabel
-                    If Not Nothing Is attset Then
+                    If attset IsNot Nothing Then
 
-                        If Not Nothing Is attset.Item("GWJeA") Then
+                        If attset.Item("GWJeA") IsNot Nothing Then
                             Att = attset.Item("GWJeA")
                             xml_data = Att.Value
                             xmldoc = New System.Xml.XmlDocument
@@ -112,7 +112,7 @@ Partial Module INV
                             ' XmlNodeList returns Nothing for an index past the end. An attribute
                             ' without a Calculation element therefore leaves shaftCalcType empty
                             ' and falls through to a new part.
-                            If Not Nothing Is n(0) Then
+                            If n(0) IsNot Nothing Then
                                 shaftCalcType = n(0).Attributes.GetNamedItem("type").Value
                             End If
                             If shaftCalcType = "Shaft" Then
@@ -123,7 +123,7 @@ Partial Module INV
                                     ' The new lengths and diameters come from the calculation just read.
                                     xmldoc = shaft.XML_Data
                                     n = xmldoc.GetElementsByTagName("Segment")
-                                    If Not Nothing Is n(0) Then
+                                    If n(0) IsNot Nothing Then
                                         For i = 0 To (n.Count - 1)
                                             ' The four arrays grow together so index i always
                                             ' refers to the same segment, in document order. For
@@ -149,7 +149,7 @@ Partial Module INV
                                     segarr1(2) = MID_Drucklinie_stuetzstellen_durchmesserL
                                     segarr1(3) = MID_Drucklinie_stuetzstellen_innerDurchmesserL
                                     n = xmldoc.GetElementsByTagName("HollowSegment")
-                                    If Not Nothing Is n(0) Then
+                                    If n(0) IsNot Nothing Then
                                         For i = 0 To (n.Count - 1)
                                             ReDim Preserve MID_Drucklinie_HohlwellestuetzstellenL(i)
                                             ReDim Preserve MID_Drucklinie_Hohlwelle_stuetzstellen_abstandL(i)
