@@ -95,9 +95,9 @@ Partial Module INV
         End If
 
 
-        ' hold2, radius1 and radius2 are in mm. Every coordinate passed to Inventor is divided by
+        ' radius5, radius1 and radius2 are in mm. Every coordinate passed to Inventor is divided by
         ' 10 because the Inventor API works in centimetres, so d1 / 20 is the outer radius in cm.
-        Dim hold2 As Double = (profil.d5 / 2)
+        Dim radius5 As Double = (profil.d5 / 2)
         Dim radius2 As Double = (profil.d2 / 2)
         Dim radius1 As Double = (profil.d1 / 2)
         ' b1 is a quarter of the tooth pitch in degrees; for z = 6, b1 = 15 and b2 = 345. Both
@@ -107,8 +107,8 @@ Partial Module INV
         Dim b1 As Double = (90 / profil.z)
 
         ' (u2, v2) is the point on the d5 circle that lies b1 degrees off the Y axis, in cm.
-        Dim u2 As Double = hold2 * Sin(b1 * Pi() / 180) / 10
-        Dim v2 As Double = hold2 * Cos(b1 * Pi() / 180) / 10
+        Dim u2 As Double = radius5 * Sin(b1 * Pi() / 180) / 10
+        Dim v2 As Double = radius5 * Cos(b1 * Pi() / 180) / 10
         ' The flank angle is chosen from the already corrected d1, so a nominal d1 slightly above
         ' 60 can still get 60 degrees.
         If profil.d1 < 60 Then
@@ -119,25 +119,25 @@ Partial Module INV
         ' This is the law of sines for the triangle between the origin, the d5 point and the outer
         ' circle. If the argument leaves [-1, 1], Asin returns NaN and every coordinate derived
         ' from it becomes NaN.
-        iwinkel = hold2 / radius1 * Sin((180 - (beta / 2) + b1) * Pi() / 180)
+        iwinkel = radius5 / radius1 * Sin((180 - (beta / 2) + b1) * Pi() / 180)
         alpha = Asin(iwinkel) * 180 / Pi()
         d = beta / 2 - alpha - b1
         ' This is the law of cosines. A is the distance in mm between the d5 point and the outer
         ' circle point separated by angle d.
-        A = Sqrt(hold2 ^ 2 + radius1 ^ 2 - 2 * hold2 * radius1 * Cos(d * Pi() / 180))
+        A = Sqrt(radius5 ^ 2 + radius1 ^ 2 - 2 * radius5 * radius1 * Cos(d * Pi() / 180))
         ' Pi() / (360 / beta) equals beta / 2 in radians, for example 30 degrees when beta = 60.
         ' (u1, v1) is the flank end on the outer diameter.
         u1 = u2 + A * Sin(Pi() / (360 / beta)) / 10
         v1 = v2 + A * Cos(Pi() / (360 / beta)) / 10
         alpha = beta / 2 - b1
-        iwinkel = hold2 / radius2 * Sin(alpha * Pi() / 180)
+        iwinkel = radius5 / radius2 * Sin(alpha * Pi() / 180)
         ' The obtuse solution, 180 minus the Asin angle, is taken here because the Asin value is
         ' the acute angle, and the triangle toward the inner circle uses the angle on the other
         ' side.
         beta1 = 180 - Asin(iwinkel) * 180 / Pi()
         d = 180 - beta1 - alpha
 
-        A = Sqrt(hold2 ^ 2 + radius2 ^ 2 - 2 * hold2 * radius2 * Cos(d * Pi() / 180))
+        A = Sqrt(radius5 ^ 2 + radius2 ^ 2 - 2 * radius5 * radius2 * Cos(d * Pi() / 180))
         ' (u3, v3) is the flank end toward the inner diameter, reached by stepping from (u2, v2)
         ' the opposite way along the same flank direction.
         u3 = u2 - A * Sin(Pi() / (360 / beta)) / 10
