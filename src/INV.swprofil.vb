@@ -32,7 +32,7 @@ Partial Module INV
         Dim Punkte As SketchPoints = Nothing
         Dim Kreise As SketchPoints = Nothing
         Dim objPoint(1) As SketchPoint
-        Dim beta, alpha, sw, beta1, d, r1, M1, history, theta, A As Double
+        Dim beta, alpha, sw, beta1, d, r1, M1, sehne, theta, A As Double
         Dim u1, v1, u3, v3, u4, v4, u5, v5, iwinkel As Double
         Dim Mittelpunkt As SketchPoint = Nothing
         Dim sPoint1(1) As SketchPoint
@@ -313,11 +313,11 @@ Partial Module INV
 
         r1 = (profil.d1 / 20 * Sin(2 * (360 - b2) * Pi() / 180))
         M1 = (profil.d1 / 20) - profil.d1 / 20 * Cos(2 * (360 - b2) * Pi() / 180)
-        ' history is the chord from (0, R) to that point, which is 2R·sin(90 / z degrees). Asin
-        ' needs history / R ≤ 1, which holds only for z ≥ 3; for z = 6, theta = 90 − 31.17 = 58.83
+        ' sehne is the chord from (0, R) to that point, which is 2R·sin(90 / z degrees). Asin
+        ' needs sehne / R ≤ 1, which holds only for z ≥ 3; for z = 6, theta = 90 − 31.17 = 58.83
         ' degrees.
-        history = Sqrt(r1 * r1 + M1 * M1)
-        theta = Asin(history / ((profil.d1 / 20)))
+        sehne = Sqrt(r1 * r1 + M1 * M1)
+        theta = Asin(sehne / ((profil.d1 / 20)))
         theta = Math.PI / 2 - theta
 
 
