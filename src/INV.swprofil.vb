@@ -30,7 +30,7 @@ Partial Module INV
         Dim oSketch4 As PlanarSketch = Nothing
         Dim oSketch3 As PlanarSketch = Nothing
         Dim Punkte As SketchPoints = Nothing
-        Dim Kreise As SketchPoints = Nothing
+        Dim Punkte3 As SketchPoints = Nothing
         Dim objPoint(1) As SketchPoint
         Dim beta, alpha, sw, beta1, d, r1, M1, sehne, theta, A As Double
         Dim u1, v1, u3, v3, u4, v4, u5, v5, iwinkel As Double
@@ -294,20 +294,20 @@ Partial Module INV
         End If
 
 
-        Kreise = oSketch3.SketchPoints()
+        Punkte3 = oSketch3.SketchPoints()
 
 
-        sPoint1(0) = Kreise.Add(tg.CreatePoint2d(u3, v3), False)
-        sPoint1(1) = Kreise.Add(tg.CreatePoint2d(u1, v1), False)
+        sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(u3, v3), False)
+        sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(u1, v1), False)
         line1 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(1), sPoint1(0))
-        sPoint1(0) = Kreise.Add(tg.CreatePoint2d(0, 0), False)
+        sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(0, 0), False)
         ' Grounding the origin keeps the symmetry and equal-length constraints from moving the
         ' whole sketch.
         oSketch3.GeometricConstraints.AddGround(CType(sPoint1(0), SketchEntity))
         ' This point on the outer circle lies 180 / z degrees off the Y axis, for example 30
         ' degrees for z = 6. zentrumlinie from the origin to it is the symmetry line of one tooth
         ' or gap.
-        sPoint1(1) = Kreise.Add(tg.CreatePoint2d((profil.d1 / 20 * Sin(2 * (360 - b2) * Pi() / 180)), profil.d1 / 20 * Cos(2 * (360 - b2) * Pi() / 180)), False)
+        sPoint1(1) = Punkte3.Add(tg.CreatePoint2d((profil.d1 / 20 * Sin(2 * (360 - b2) * Pi() / 180)), profil.d1 / 20 * Cos(2 * (360 - b2) * Pi() / 180)), False)
         zentrumlinie = oSketch3.SketchLines.AddByTwoPoints(sPoint1(1), sPoint1(0))
         zentrumlinie.Construction = True
 
@@ -322,12 +322,12 @@ Partial Module INV
 
 
         ze = spiegelPunkt(u3, v3, theta)
-        sPoint1(0) = Kreise.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
+        sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
         ze = spiegelPunkt(u1, v1, theta)
-        sPoint1(1) = Kreise.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
+        sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
         line2 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
 
-        Mittelpunkt = Kreise.Add(tg.CreatePoint2d(0, 0), False)
+        Mittelpunkt = Punkte3.Add(tg.CreatePoint2d(0, 0), False)
         ' The symmetry and equal-length constraints bind line2 to line1 across zentrumlinie,
         ' whatever coordinates line2 was created from.
         oSketch3.GeometricConstraints.AddSymmetry(CType(line1, SketchEntity), CType(line2, SketchEntity), zentrumlinie)
@@ -353,21 +353,21 @@ Partial Module INV
             arc4 = oSketch3.SketchArcs.AddByCenterStartEndPoint(tg.CreatePoint2d(ze(0), ze(1)), tg.CreatePoint2d(ze2(0), ze2(1)), tg.CreatePoint2d(ze1(0), ze1(1)), True)
             oSketch3.GeometricConstraints.AddSymmetry(CType(arc3, SketchEntity), CType(arc4, SketchEntity), zentrumlinie)
 
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d(0, v5), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(0, v5), False)
             ' The profile drops 0.05 cm below v5, inside the core cylinder, so the joined tooth
             ' overlaps the core rather than only touching it.
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d(0, v5 - 0.05), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(0, v5 - 0.05), False)
             line3 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
 
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d(0, v5 - 0.05), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(0, v5 - 0.05), False)
             ' 4 * (360 - b2) equals 360 / z, one full pitch; for z = 6 that is 60 degrees. line3
             ' at 0 degrees and line7 at one pitch are mirror images across the 180 / z symmetry
             ' line.
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d((v5 - 0.05) * Sin(4 * (360 - b2) * Pi() / 180), (v5 - 0.05) * Cos(4 * (360 - b2) * Pi() / 180)), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d((v5 - 0.05) * Sin(4 * (360 - b2) * Pi() / 180), (v5 - 0.05) * Cos(4 * (360 - b2) * Pi() / 180)), False)
             line5 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
 
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d((v5 - 0.05) * Sin(4 * (360 - b2) * Pi() / 180), (v5 - 0.05) * Cos(4 * (360 - b2) * Pi() / 180)), False)
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d(v5 * Sin(4 * (360 - b2) * Pi() / 180), v5 * Cos(4 * (360 - b2) * Pi() / 180)), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d((v5 - 0.05) * Sin(4 * (360 - b2) * Pi() / 180), (v5 - 0.05) * Cos(4 * (360 - b2) * Pi() / 180)), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(v5 * Sin(4 * (360 - b2) * Pi() / 180), v5 * Cos(4 * (360 - b2) * Pi() / 180)), False)
             line7 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
 
             ' These merges close the loop arc1, line1, arc3, line3, line5, line7, arc4, line2,
@@ -392,28 +392,28 @@ Partial Module INV
         Else
 
             beta1 = Atan((u3 / v3)) * 180 / Pi()
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d(u3, v3), False)
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180)), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(u3, v3), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180)), False)
             line3 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
             ze = spiegelPunkt(u3, v3, theta)
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
             ze = spiegelPunkt(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180), theta)
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
 
             line4 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
             oSketch3.GeometricConstraints.AddSymmetry(CType(line3, SketchEntity), CType(line4, SketchEntity), zentrumlinie)
             oSketch3.GeometricConstraints.AddEqualLength(line3, line4)
 
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180)), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180)), False)
             ' x = y · tan(180 / z) puts this point on the symmetry line, so its mirrored
             ' counterpart lands on the same spot and line5 and line6 can be merged end to end.
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d(((v3 - 0.2 * v3 * Cos(beta1 * Pi() / 180)) * Tan(2 * (360 - b2) * Pi() / 180)), v3 - 0.2 * v3 * Cos(beta1 * Pi() / 180)), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(((v3 - 0.2 * v3 * Cos(beta1 * Pi() / 180)) * Tan(2 * (360 - b2) * Pi() / 180)), v3 - 0.2 * v3 * Cos(beta1 * Pi() / 180)), False)
             line5 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
             ze = spiegelPunkt(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180), theta)
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
             ze = spiegelPunkt(((v3 - 0.2 * v3 * Cos(beta1 * Pi() / 180)) * Tan(2 * (360 - b2) * Pi() / 180)), v3 - 0.2 * v3 * Cos(beta1 * Pi() / 180), theta)
 
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
             line6 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
 
 
@@ -564,9 +564,9 @@ Partial Module INV
             Punkte = Nothing
         End If
 
-        If Kreise Is Nothing = False Then
-            Runtime.InteropServices.Marshal.ReleaseComObject(Kreise)
-            Kreise = Nothing
+        If Punkte3 Is Nothing = False Then
+            Runtime.InteropServices.Marshal.ReleaseComObject(Punkte3)
+            Punkte3 = Nothing
         End If
 
         If Mittelpunkt Is Nothing = False Then
@@ -766,9 +766,9 @@ Fehler:
             Punkte = Nothing
         End If
 
-        If Kreise Is Nothing = False Then
-            Runtime.InteropServices.Marshal.ReleaseComObject(Kreise)
-            Kreise = Nothing
+        If Punkte3 Is Nothing = False Then
+            Runtime.InteropServices.Marshal.ReleaseComObject(Punkte3)
+            Punkte3 = Nothing
         End If
 
         If Mittelpunkt Is Nothing = False Then
