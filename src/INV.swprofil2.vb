@@ -38,8 +38,8 @@ Partial Module INV
         Dim loch As Inventor.ExtrudeFeature = Nothing
         Dim rundbogen1 As Inventor.SketchArc = Nothing
         Dim Arbeitsebene As Inventor.WorkPlane = Nothing
-        Dim winkeltext1 As String
-        Dim winkel As String
+        Dim fragetext As String
+        Dim eingabe As String
         Dim radius As String
 
 
@@ -133,20 +133,20 @@ Partial Module INV
 
         kreise1 = Sketch1.SketchCircles
         If nabenindex = 0 Then
-            winkeltext1 = lang.getText("msg_outerdiameter") & profil.d1 & lang.getText("msg_getdiameter")
+            fragetext = lang.getText("msg_outerdiameter") & profil.d1 & lang.getText("msg_getdiameter")
             ' The suggested value is d1 - d2 rounded to whole units, e.g. d1 = 100, d2 = 40
             ' suggests 60.
-            winkel = InputBox(winkeltext1, lang.getText("msg_question"), CStr(System.Math.Round(profil.d1 - profil.d2, 0)))
-            If winkel = "" Then GoTo Aufraeumen
-            radius = Val(testdezimal(winkel))
+            eingabe = InputBox(fragetext, lang.getText("msg_question"), CStr(System.Math.Round(profil.d1 - profil.d2, 0)))
+            If eingabe = "" Then GoTo Aufraeumen
+            radius = Val(testdezimal(eingabe))
             ' Asks again until the value is positive. Text that Val cannot read becomes 0 and also
             ' asks again. An empty answer or Cancel releases and leaves the method.
             While radius <= 0
                 MsgBox(lang.getText("msg_radius_is"))
-                winkeltext1 = lang.getText("msg_outerdiameter") & profil.d1 & lang.getText("msg_getdiameter")
-                winkel = InputBox(winkeltext1, lang.getText("msg_question"), CStr(System.Math.Round(profil.d1 - profil.d2, 0)))
-                If winkel = "" Then GoTo Aufraeumen
-                radius = Val(testdezimal(winkel))
+                fragetext = lang.getText("msg_outerdiameter") & profil.d1 & lang.getText("msg_getdiameter")
+                eingabe = InputBox(fragetext, lang.getText("msg_question"), CStr(System.Math.Round(profil.d1 - profil.d2, 0)))
+                If eingabe = "" Then GoTo Aufraeumen
+                radius = Val(testdezimal(eingabe))
             End While
             ' Entered value / 10 in API units, e.g. 8 gives a flange radius of 0.8.
             Flanschradius = radius / 10
