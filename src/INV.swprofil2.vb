@@ -54,7 +54,7 @@ Partial Module INV
         Dim rotationsprofil1 As Inventor.Profile = Nothing
         Dim rotationsprofil2 As Inventor.Profile = Nothing
         Dim kreise6 As Inventor.SketchCircles = Nothing
-        Dim line As Inventor.WorkAxis = Nothing
+        Dim achse As Inventor.WorkAxis = Nothing
 
         partDoc = Nothing
         TG = Nothing
@@ -79,7 +79,7 @@ Partial Module INV
         geradelinie5 = Nothing
         Arbeitsebene = Nothing
         rundbogen1 = Nothing
-        line = Nothing
+        achse = Nothing
 
         ' Every COM error jumps to the release block, which shows it. The part built so far
         ' stays in Inventor.
@@ -312,10 +312,10 @@ Partial Module INV
             ' slots.
             loch1 = partCompDef.Features.ExtrudeFeatures.AddByDistanceExtent(lagerprofil1, profil.ltr / 10 + Flanschradius * 1.5, PartFeatureExtentDirectionEnum.kNegativeExtentDirection, PartFeatureOperationEnum.kJoinOperation, Reflection.Missing.Value)
             ObjectCollection.Add(loch1)
-            line = partCompDef.WorkAxes.Item(3) 'positiv Z
+            achse = partCompDef.WorkAxes.Item(3) 'positiv Z
             ' profil.z copies fitted into a full turn give equal spacing, e.g. z = 12 puts them
             ' 30° apart.
-            partCompDef.Features.CircularPatternFeatures.Add(ObjectCollection, line, True, profil.z, 2 * Pi(), True, PatternComputeTypeEnum.kIdenticalCompute)
+            partCompDef.Features.CircularPatternFeatures.Add(ObjectCollection, achse, True, profil.z, 2 * Pi(), True, PatternComputeTypeEnum.kIdenticalCompute)
             '  durchleuchtung-------------------------------------------------------------------------------------
             Dim aussenradius As Double
             Dim innenradius As Double
@@ -374,7 +374,7 @@ Partial Module INV
             geradelinie8.EndSketchPoint.Merge(geradelinie6.StartSketchPoint)
 
             rotationsprofil2 = sketch8.Profiles.AddForSolid(True, Reflection.Missing.Value, Reflection.Missing.Value)
-            partCompDef.Features.RevolveFeatures.AddByAngle(rotationsprofil2, line, 2 * Pi(), PartFeatureExtentDirectionEnum.kPositiveExtentDirection, PartFeatureOperationEnum.kCutOperation)
+            partCompDef.Features.RevolveFeatures.AddByAngle(rotationsprofil2, achse, 2 * Pi(), PartFeatureExtentDirectionEnum.kPositiveExtentDirection, PartFeatureOperationEnum.kCutOperation)
             ' Durchleuchtung ende-----------------------------------------------------------------------------------------
 
         Else
@@ -382,8 +382,8 @@ Partial Module INV
             lagerprofil1 = sketch13.Profiles.AddForSolid(True, Reflection.Missing.Value, Reflection.Missing.Value)
             loch1 = partCompDef.Features.ExtrudeFeatures.AddByDistanceExtent(lagerprofil1, profil.ltr / 10, PartFeatureExtentDirectionEnum.kNegativeExtentDirection, PartFeatureOperationEnum.kCutOperation, Reflection.Missing.Value)
             ObjectCollection.Add(loch1)
-            line = partCompDef.WorkAxes.Item(3) 'positiv Z
-            partCompDef.Features.CircularPatternFeatures.Add(ObjectCollection, line, True, profil.z, 2 * Pi(), True, PatternComputeTypeEnum.kIdenticalCompute)
+            achse = partCompDef.WorkAxes.Item(3) 'positiv Z
+            partCompDef.Features.CircularPatternFeatures.Add(ObjectCollection, achse, True, profil.z, 2 * Pi(), True, PatternComputeTypeEnum.kIdenticalCompute)
 
             If InvApp.SoftwareVersion.Major > 11 Then
                 If InvApp.ActiveEditObject Is Nothing Then
@@ -557,7 +557,7 @@ Aufraeumen:
             System.Runtime.InteropServices.Marshal.ReleaseComObject(rundbogen1)
             rundbogen1 = Nothing
         End If
-        If line IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(line) : line = Nothing
+        If achse IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(achse) : achse = Nothing
         If sketch8 IsNot Nothing Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(sketch8)
             sketch8 = Nothing
