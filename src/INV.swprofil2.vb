@@ -96,9 +96,9 @@ Partial Module INV
             partDoc = InvApp.ActiveDocument
             partCompDef = partDoc.ComponentDefinition
             If Not partCompDef Is Nothing Then
-                ' Features.Count = Nothing is Count = 0, so an empty active part is reused and one
-                ' that already has features gets a fresh document.
-                If (Not partCompDef.Features.Count = Nothing) Then
+                ' An empty active part is reused, and one that already has features gets a fresh
+                ' document.
+                If partCompDef.Features.Count <> 0 Then
                     partDoc = InvApp.Documents.Add(DocumentTypeEnum.kPartDocumentObject, InvApp.GetTemplateFile(DocumentTypeEnum.kPartDocumentObject, SystemOfMeasureEnum.kDefaultSystemOfMeasure, DraftingStandardEnum.kDefault_DraftingStandard), True)
                 End If
             Else
