@@ -24,7 +24,7 @@ Partial Module INV
         Dim l_loftDefExtrude As Inventor.LoftDefinition 'extrusion for pattern
         Dim l_loftFeature As Inventor.LoftFeature 'loft for cut
         Dim l_Rails As Inventor.LoftRails 'Führungsschienen
-        Dim NNTPS3D(3) As Inventor.Sketch3D
+        Dim railSketches(3) As Inventor.Sketch3D
         Dim bohrungsSkizze As PlanarSketch = Nothing 'Skizze
         Dim bohrungsKreis As SketchCircle = Nothing
         Dim bohrungsProf As Inventor.Profile = Nothing
@@ -236,15 +236,15 @@ Partial Module INV
                 crvProfils(i) = profilerzeugenBevelgear(i, partCompDef, oTransGeom, planeSketchesCollection)
             Next
 
-            NNTPS3D(0) = partCompDef.Sketches3D.Add
-            NNTPS3D(1) = partCompDef.Sketches3D.Add
-            NNTPS3D(2) = partCompDef.Sketches3D.Add
-            NNTPS3D(3) = partCompDef.Sketches3D.Add
+            railSketches(0) = partCompDef.Sketches3D.Add
+            railSketches(1) = partCompDef.Sketches3D.Add
+            railSketches(2) = partCompDef.Sketches3D.Add
+            railSketches(3) = partCompDef.Sketches3D.Add
             ' Each rail is a spline through the five collected section end points.
-            NNTPS3D(0).SketchSplines3D.Add(planeSketchesCollection(0), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
-            NNTPS3D(1).SketchSplines3D.Add(planeSketchesCollection(1), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
-            NNTPS3D(2).SketchSplines3D.Add(planeSketchesCollection(2), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
-            NNTPS3D(3).SketchSplines3D.Add(planeSketchesCollection(3), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
+            railSketches(0).SketchSplines3D.Add(planeSketchesCollection(0), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
+            railSketches(1).SketchSplines3D.Add(planeSketchesCollection(1), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
+            railSketches(2).SketchSplines3D.Add(planeSketchesCollection(2), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
+            railSketches(3).SketchSplines3D.Add(planeSketchesCollection(3), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
 
             ' The rails are already built from the points, so slot 0 is reused to hold the loft
             ' sections in the same order as the rail points.
@@ -257,10 +257,10 @@ Partial Module INV
             ' Cuts a single tooth gap from the revolved blank; the pattern below repeats it.
             l_loftDefExtrude = partCompDef.Features.LoftFeatures.CreateLoftDefinition(planeSketchesCollection(0), PartFeatureOperationEnum.kCutOperation)
             l_Rails = l_loftDefExtrude.LoftRails
-            l_Rails.Add(NNTPS3D(0).Profiles3D.AddOpen)
-            l_Rails.Add(NNTPS3D(1).Profiles3D.AddOpen)
-            l_Rails.Add(NNTPS3D(2).Profiles3D.AddOpen)
-            l_Rails.Add(NNTPS3D(3).Profiles3D.AddOpen)
+            l_Rails.Add(railSketches(0).Profiles3D.AddOpen)
+            l_Rails.Add(railSketches(1).Profiles3D.AddOpen)
+            l_Rails.Add(railSketches(2).Profiles3D.AddOpen)
+            l_Rails.Add(railSketches(3).Profiles3D.AddOpen)
             l_loftFeature = partCompDef.Features.LoftFeatures.Add(l_loftDefExtrude)
 
             ' This must be the axis the blank was revolved about (x = 0 in the sketch on work
