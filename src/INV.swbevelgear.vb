@@ -21,7 +21,7 @@ Partial Module INV
         Dim revolveFeat As RevolveFeature 'Drehteil
         Dim prof As Inventor.Profile 'Drehteil
         Dim planeSketchesCollection(3) As ObjectCollection ' collections for spline3D
-        Dim l_loftDefExtrude As Inventor.LoftDefinition 'extrusion for pattern
+        Dim l_loftDef As Inventor.LoftDefinition 'loft definition for cut
         Dim l_loftFeature As Inventor.LoftFeature 'loft for cut
         Dim l_Rails As Inventor.LoftRails 'Führungsschienen
         Dim railSketches(3) As Inventor.Sketch3D
@@ -255,13 +255,13 @@ Partial Module INV
             Next
 
             ' Cuts a single tooth gap from the revolved blank; the pattern below repeats it.
-            l_loftDefExtrude = partCompDef.Features.LoftFeatures.CreateLoftDefinition(planeSketchesCollection(0), PartFeatureOperationEnum.kCutOperation)
-            l_Rails = l_loftDefExtrude.LoftRails
+            l_loftDef = partCompDef.Features.LoftFeatures.CreateLoftDefinition(planeSketchesCollection(0), PartFeatureOperationEnum.kCutOperation)
+            l_Rails = l_loftDef.LoftRails
             l_Rails.Add(railSketches(0).Profiles3D.AddOpen)
             l_Rails.Add(railSketches(1).Profiles3D.AddOpen)
             l_Rails.Add(railSketches(2).Profiles3D.AddOpen)
             l_Rails.Add(railSketches(3).Profiles3D.AddOpen)
-            l_loftFeature = partCompDef.Features.LoftFeatures.Add(l_loftDefExtrude)
+            l_loftFeature = partCompDef.Features.LoftFeatures.Add(l_loftDef)
 
             ' This must be the axis the blank was revolved about (x = 0 in the sketch on work
             ' plane 3), or the gaps would be patterned off-centre.
