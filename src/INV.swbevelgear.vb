@@ -406,8 +406,8 @@ Partial Module INV
         Dim l_oCollec As Inventor.ObjectCollection = Nothing
         l_oCollec = InvApp.TransientObjects.CreateObjectCollection
 
-        For Spline3D = 0 To Punkte3D.Length - 1
-            l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+        For k = 0 To Punkte3D.Length - 1
+            l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
         Next
         Dim splines(7) As SketchSpline3D
         splines(0) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
@@ -419,8 +419,8 @@ Partial Module INV
         ' not projected. The other arrays are read without a check.
         If Not Punkte3D Is Nothing Then
             l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-            For Spline3D = 0 To Punkte3D.Length - 1
-                l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+            For k = 0 To Punkte3D.Length - 1
+                l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
             Next
             splines(1) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
             splines(1).FitMethod = SplineFitMethodEnum.kACADSplineFit
@@ -428,8 +428,8 @@ Partial Module INV
 
         Punkte3D = bevelgear.hauptschneideLeftPunkteArray(i)
         l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-        For Spline3D = 0 To Punkte3D.Length - 1
-            l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+        For k = 0 To Punkte3D.Length - 1
+            l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
         Next
         splines(2) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
         splines(2).FitMethod = SplineFitMethodEnum.kACADSplineFit
@@ -437,16 +437,16 @@ Partial Module INV
 
         Punkte3D = bevelgear.tipPatchPunkteArray(i)
         l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-        For Spline3D = 0 To Punkte3D.Length - 1
-            l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+        For k = 0 To Punkte3D.Length - 1
+            l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
         Next
         splines(3) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
         splines(3).FitMethod = SplineFitMethodEnum.kACADSplineFit
 
         Punkte3D = bevelgear.hauptschneideRightPunkteArray(i)
         l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-        For Spline3D = 0 To Punkte3D.Length - 1
-            l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+        For k = 0 To Punkte3D.Length - 1
+            l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
         Next
         splines(4) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
         splines(4).FitMethod = SplineFitMethodEnum.kACADSplineFit
@@ -455,8 +455,8 @@ Partial Module INV
         Punkte3D = bevelgear.protuberanzgeradeRightPunkteArray(i)
         If Not Punkte3D Is Nothing Then
             l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-            For Spline3D = 0 To Punkte3D.Length - 1
-                l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+            For k = 0 To Punkte3D.Length - 1
+                l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
             Next
             splines(5) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
             splines(5).FitMethod = SplineFitMethodEnum.kACADSplineFit
@@ -464,16 +464,16 @@ Partial Module INV
 
         Punkte3D = bevelgear.kopfabrundungRightPunkteArray(i)
         l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-        For Spline3D = 0 To Punkte3D.Length - 1
-            l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+        For k = 0 To Punkte3D.Length - 1
+            l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
         Next
         splines(6) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
         splines(6).FitMethod = SplineFitMethodEnum.kACADSplineFit
 
         Punkte3D = bevelgear.patchPunkteArray(i)
         l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-        For Spline3D = 0 To Punkte3D.Length - 1
-            l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+        For k = 0 To Punkte3D.Length - 1
+            l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
         Next
         splines(7) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
         splines(7).FitMethod = SplineFitMethodEnum.kACADSplineFit
