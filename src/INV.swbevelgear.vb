@@ -490,10 +490,10 @@ Partial Module INV
 
         ' Splines 0, 2, 4 and 6 are always created, so every call adds exactly one point to each
         ' rail collection.
-        For Konstrukt = 0 To 7
-            If Not splines(Konstrukt) Is Nothing Then
-                Spline3DSketch = objSketchProjZ.AddByProjectingEntity(splines(Konstrukt))
-                Select Case Konstrukt
+        For s = 0 To 7
+            If Not splines(s) Is Nothing Then
+                Spline3DSketch = objSketchProjZ.AddByProjectingEntity(splines(s))
+                Select Case s
                     Case 0
                         Spline3DCollection(0).Add(Spline3DSketch.EndSketchPoint)
                     Case 2
