@@ -507,8 +507,8 @@ Partial Module INV
         Next
         ' Only the construction geometry is hidden; the returned planar sketch stays as the loft
         ' section.
-        objSketchProf.Visible = 0
-        objPlane.Visible = 0
+        objSketchProf.Visible = False
+        objPlane.Visible = False
         profilerzeugenBevelgear = objSketchProjZ
     End Function
 
