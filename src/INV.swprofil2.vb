@@ -35,7 +35,7 @@ Partial Module INV
         Dim kreise2 As Inventor.SketchCircles = Nothing
         Dim kreise3 As Inventor.SketchCircles = Nothing
         Dim kreise5 As Inventor.SketchCircles = Nothing
-        Dim loch As Inventor.ExtrudeFeature = Nothing
+        Dim flansch As Inventor.ExtrudeFeature = Nothing
         Dim rundbogen1 As Inventor.SketchArc = Nothing
         Dim Arbeitsebene As Inventor.WorkPlane = Nothing
         Dim fragetext As String
@@ -66,7 +66,7 @@ Partial Module INV
         kreise1 = Nothing
         kreise5 = Nothing
         kreise3 = Nothing
-        loch = Nothing
+        flansch = Nothing
         Sketch9 = Nothing
         sketch13 = Nothing
         lagerprofil1 = Nothing
@@ -175,7 +175,7 @@ Partial Module INV
             lagerprofil5 = Sketch9.Profiles.AddForSolid(True, Reflection.Missing.Value, Reflection.Missing.Value)
             ' The flange grows upward from the XY plane to z = 1.5 * Flanschradius. The tooth
             ' sketch plane below is offset by the same amount, so the two must stay equal.
-            loch = partCompDef.Features.ExtrudeFeatures.AddByDistanceExtent(lagerprofil5, 1.5 * Flanschradius, PartFeatureExtentDirectionEnum.kPositiveExtentDirection, PartFeatureOperationEnum.kJoinOperation, Reflection.Missing.Value)
+            flansch = partCompDef.Features.ExtrudeFeatures.AddByDistanceExtent(lagerprofil5, 1.5 * Flanschradius, PartFeatureExtentDirectionEnum.kPositiveExtentDirection, PartFeatureOperationEnum.kJoinOperation, Reflection.Missing.Value)
             ' rundansicht
             If InvApp.SoftwareVersion.Major > 11 Then
                 If InvApp.ActiveEditObject Is Nothing Then
@@ -509,9 +509,9 @@ Aufraeumen:
             System.Runtime.InteropServices.Marshal.ReleaseComObject(rotationsprofil2)
             rotationsprofil2 = Nothing
         End If
-        If loch IsNot Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(loch)
-            loch = Nothing
+        If flansch IsNot Nothing Then
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(flansch)
+            flansch = Nothing
         End If
         If loch1 IsNot Nothing Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(loch1)
