@@ -21,10 +21,10 @@ Partial Module INV
         Dim revolveFeat As RevolveFeature 'Drehteil
         Dim prof As Inventor.Profile 'Drehteil
         Dim planeSketchesCollection(3) As ObjectCollection ' collections for spline3D
-        Dim l_loftDefExtrude As Inventor.LoftDefinition 'extrusion for pattern
+        Dim l_loftDef As Inventor.LoftDefinition 'loft definition for cut
         Dim l_loftFeature As Inventor.LoftFeature 'loft for cut
         Dim l_Rails As Inventor.LoftRails 'Führungsschienen
-        Dim NNTPS3D(3) As Inventor.Sketch3D
+        Dim railSketches(3) As Inventor.Sketch3D
         Dim bohrungsSkizze As PlanarSketch = Nothing 'Skizze
         Dim bohrungsKreis As SketchCircle = Nothing
         Dim bohrungsProf As Inventor.Profile = Nothing
@@ -236,15 +236,15 @@ Partial Module INV
                 crvProfils(i) = profilerzeugenBevelgear(i, partCompDef, oTransGeom, planeSketchesCollection)
             Next
 
-            NNTPS3D(0) = partCompDef.Sketches3D.Add
-            NNTPS3D(1) = partCompDef.Sketches3D.Add
-            NNTPS3D(2) = partCompDef.Sketches3D.Add
-            NNTPS3D(3) = partCompDef.Sketches3D.Add
+            railSketches(0) = partCompDef.Sketches3D.Add
+            railSketches(1) = partCompDef.Sketches3D.Add
+            railSketches(2) = partCompDef.Sketches3D.Add
+            railSketches(3) = partCompDef.Sketches3D.Add
             ' Each rail is a spline through the five collected section end points.
-            NNTPS3D(0).SketchSplines3D.Add(planeSketchesCollection(0), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
-            NNTPS3D(1).SketchSplines3D.Add(planeSketchesCollection(1), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
-            NNTPS3D(2).SketchSplines3D.Add(planeSketchesCollection(2), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
-            NNTPS3D(3).SketchSplines3D.Add(planeSketchesCollection(3), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
+            railSketches(0).SketchSplines3D.Add(planeSketchesCollection(0), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
+            railSketches(1).SketchSplines3D.Add(planeSketchesCollection(1), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
+            railSketches(2).SketchSplines3D.Add(planeSketchesCollection(2), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
+            railSketches(3).SketchSplines3D.Add(planeSketchesCollection(3), SplineFitMethodEnum.kSweetSplineFit).FitMethod = SplineFitMethodEnum.kACADSplineFit
 
             ' The rails are already built from the points, so slot 0 is reused to hold the loft
             ' sections in the same order as the rail points.
@@ -255,13 +255,13 @@ Partial Module INV
             Next
 
             ' Cuts a single tooth gap from the revolved blank; the pattern below repeats it.
-            l_loftDefExtrude = partCompDef.Features.LoftFeatures.CreateLoftDefinition(planeSketchesCollection(0), PartFeatureOperationEnum.kCutOperation)
-            l_Rails = l_loftDefExtrude.LoftRails
-            l_Rails.Add(NNTPS3D(0).Profiles3D.AddOpen)
-            l_Rails.Add(NNTPS3D(1).Profiles3D.AddOpen)
-            l_Rails.Add(NNTPS3D(2).Profiles3D.AddOpen)
-            l_Rails.Add(NNTPS3D(3).Profiles3D.AddOpen)
-            l_loftFeature = partCompDef.Features.LoftFeatures.Add(l_loftDefExtrude)
+            l_loftDef = partCompDef.Features.LoftFeatures.CreateLoftDefinition(planeSketchesCollection(0), PartFeatureOperationEnum.kCutOperation)
+            l_Rails = l_loftDef.LoftRails
+            l_Rails.Add(railSketches(0).Profiles3D.AddOpen)
+            l_Rails.Add(railSketches(1).Profiles3D.AddOpen)
+            l_Rails.Add(railSketches(2).Profiles3D.AddOpen)
+            l_Rails.Add(railSketches(3).Profiles3D.AddOpen)
+            l_loftFeature = partCompDef.Features.LoftFeatures.Add(l_loftDef)
 
             ' This must be the axis the blank was revolved about (x = 0 in the sketch on work
             ' plane 3), or the gaps would be patterned off-centre.
@@ -406,8 +406,8 @@ Partial Module INV
         Dim l_oCollec As Inventor.ObjectCollection = Nothing
         l_oCollec = InvApp.TransientObjects.CreateObjectCollection
 
-        For Spline3D = 0 To Punkte3D.Length - 1
-            l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+        For k = 0 To Punkte3D.Length - 1
+            l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
         Next
         Dim splines(7) As SketchSpline3D
         splines(0) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
@@ -419,8 +419,8 @@ Partial Module INV
         ' not projected. The other arrays are read without a check.
         If Not Punkte3D Is Nothing Then
             l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-            For Spline3D = 0 To Punkte3D.Length - 1
-                l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+            For k = 0 To Punkte3D.Length - 1
+                l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
             Next
             splines(1) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
             splines(1).FitMethod = SplineFitMethodEnum.kACADSplineFit
@@ -428,8 +428,8 @@ Partial Module INV
 
         Punkte3D = bevelgear.hauptschneideLeftPunkteArray(i)
         l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-        For Spline3D = 0 To Punkte3D.Length - 1
-            l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+        For k = 0 To Punkte3D.Length - 1
+            l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
         Next
         splines(2) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
         splines(2).FitMethod = SplineFitMethodEnum.kACADSplineFit
@@ -437,16 +437,16 @@ Partial Module INV
 
         Punkte3D = bevelgear.tipPatchPunkteArray(i)
         l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-        For Spline3D = 0 To Punkte3D.Length - 1
-            l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+        For k = 0 To Punkte3D.Length - 1
+            l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
         Next
         splines(3) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
         splines(3).FitMethod = SplineFitMethodEnum.kACADSplineFit
 
         Punkte3D = bevelgear.hauptschneideRightPunkteArray(i)
         l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-        For Spline3D = 0 To Punkte3D.Length - 1
-            l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+        For k = 0 To Punkte3D.Length - 1
+            l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
         Next
         splines(4) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
         splines(4).FitMethod = SplineFitMethodEnum.kACADSplineFit
@@ -455,8 +455,8 @@ Partial Module INV
         Punkte3D = bevelgear.protuberanzgeradeRightPunkteArray(i)
         If Not Punkte3D Is Nothing Then
             l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-            For Spline3D = 0 To Punkte3D.Length - 1
-                l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+            For k = 0 To Punkte3D.Length - 1
+                l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
             Next
             splines(5) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
             splines(5).FitMethod = SplineFitMethodEnum.kACADSplineFit
@@ -464,16 +464,16 @@ Partial Module INV
 
         Punkte3D = bevelgear.kopfabrundungRightPunkteArray(i)
         l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-        For Spline3D = 0 To Punkte3D.Length - 1
-            l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+        For k = 0 To Punkte3D.Length - 1
+            l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
         Next
         splines(6) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
         splines(6).FitMethod = SplineFitMethodEnum.kACADSplineFit
 
         Punkte3D = bevelgear.patchPunkteArray(i)
         l_oCollec = InvApp.TransientObjects.CreateObjectCollection
-        For Spline3D = 0 To Punkte3D.Length - 1
-            l_oCollec.Add(objTG.CreatePoint(Punkte3D(Spline3D).x / 10, Punkte3D(Spline3D).y / 10, Punkte3D(Spline3D).z / 10))
+        For k = 0 To Punkte3D.Length - 1
+            l_oCollec.Add(objTG.CreatePoint(Punkte3D(k).x / 10, Punkte3D(k).y / 10, Punkte3D(k).z / 10))
         Next
         splines(7) = objSketchProf.SketchSplines3D.Add(l_oCollec, SplineFitMethodEnum.kSweetSplineFit)
         splines(7).FitMethod = SplineFitMethodEnum.kACADSplineFit
@@ -490,10 +490,10 @@ Partial Module INV
 
         ' Splines 0, 2, 4 and 6 are always created, so every call adds exactly one point to each
         ' rail collection.
-        For Konstrukt = 0 To 7
-            If Not splines(Konstrukt) Is Nothing Then
-                Spline3DSketch = objSketchProjZ.AddByProjectingEntity(splines(Konstrukt))
-                Select Case Konstrukt
+        For s = 0 To 7
+            If Not splines(s) Is Nothing Then
+                Spline3DSketch = objSketchProjZ.AddByProjectingEntity(splines(s))
+                Select Case s
                     Case 0
                         Spline3DCollection(0).Add(Spline3DSketch.EndSketchPoint)
                     Case 2
@@ -507,8 +507,8 @@ Partial Module INV
         Next
         ' Only the construction geometry is hidden; the returned planar sketch stays as the loft
         ' section.
-        objSketchProf.Visible = 0
-        objPlane.Visible = 0
+        objSketchProf.Visible = False
+        objPlane.Visible = False
         profilerzeugenBevelgear = objSketchProjZ
     End Function
 

@@ -30,9 +30,9 @@ Partial Module INV
         Dim oSketch4 As PlanarSketch = Nothing
         Dim oSketch3 As PlanarSketch = Nothing
         Dim Punkte As SketchPoints = Nothing
-        Dim Kreise As SketchPoints = Nothing
+        Dim Punkte3 As SketchPoints = Nothing
         Dim objPoint(1) As SketchPoint
-        Dim beta, alpha, sw, beta1, d, r1, M1, history, theta, A As Double
+        Dim beta, alpha, sw, beta1, d, r1, M1, sehne, theta, A As Double
         Dim u1, v1, u3, v3, u4, v4, u5, v5, iwinkel As Double
         Dim Mittelpunkt As SketchPoint = Nothing
         Dim sPoint1(1) As SketchPoint
@@ -95,9 +95,9 @@ Partial Module INV
         End If
 
 
-        ' hold2, radius1 and radius2 are in mm. Every coordinate passed to Inventor is divided by
+        ' radius5, radius1 and radius2 are in mm. Every coordinate passed to Inventor is divided by
         ' 10 because the Inventor API works in centimetres, so d1 / 20 is the outer radius in cm.
-        Dim hold2 As Double = (profil.d5 / 2)
+        Dim radius5 As Double = (profil.d5 / 2)
         Dim radius2 As Double = (profil.d2 / 2)
         Dim radius1 As Double = (profil.d1 / 2)
         ' b1 is a quarter of the tooth pitch in degrees; for z = 6, b1 = 15 and b2 = 345. Both
@@ -107,8 +107,8 @@ Partial Module INV
         Dim b1 As Double = (90 / profil.z)
 
         ' (u2, v2) is the point on the d5 circle that lies b1 degrees off the Y axis, in cm.
-        Dim u2 As Double = hold2 * Sin(b1 * Pi() / 180) / 10
-        Dim v2 As Double = hold2 * Cos(b1 * Pi() / 180) / 10
+        Dim u2 As Double = radius5 * Sin(b1 * Pi() / 180) / 10
+        Dim v2 As Double = radius5 * Cos(b1 * Pi() / 180) / 10
         ' The flank angle is chosen from the already corrected d1, so a nominal d1 slightly above
         ' 60 can still get 60 degrees.
         If profil.d1 < 60 Then
@@ -119,25 +119,25 @@ Partial Module INV
         ' This is the law of sines for the triangle between the origin, the d5 point and the outer
         ' circle. If the argument leaves [-1, 1], Asin returns NaN and every coordinate derived
         ' from it becomes NaN.
-        iwinkel = hold2 / radius1 * Sin((180 - (beta / 2) + b1) * Pi() / 180)
+        iwinkel = radius5 / radius1 * Sin((180 - (beta / 2) + b1) * Pi() / 180)
         alpha = Asin(iwinkel) * 180 / Pi()
         d = beta / 2 - alpha - b1
         ' This is the law of cosines. A is the distance in mm between the d5 point and the outer
         ' circle point separated by angle d.
-        A = Sqrt(hold2 ^ 2 + radius1 ^ 2 - 2 * hold2 * radius1 * Cos(d * Pi() / 180))
+        A = Sqrt(radius5 ^ 2 + radius1 ^ 2 - 2 * radius5 * radius1 * Cos(d * Pi() / 180))
         ' Pi() / (360 / beta) equals beta / 2 in radians, for example 30 degrees when beta = 60.
         ' (u1, v1) is the flank end on the outer diameter.
         u1 = u2 + A * Sin(Pi() / (360 / beta)) / 10
         v1 = v2 + A * Cos(Pi() / (360 / beta)) / 10
         alpha = beta / 2 - b1
-        iwinkel = hold2 / radius2 * Sin(alpha * Pi() / 180)
+        iwinkel = radius5 / radius2 * Sin(alpha * Pi() / 180)
         ' The obtuse solution, 180 minus the Asin angle, is taken here because the Asin value is
         ' the acute angle, and the triangle toward the inner circle uses the angle on the other
         ' side.
         beta1 = 180 - Asin(iwinkel) * 180 / Pi()
         d = 180 - beta1 - alpha
 
-        A = Sqrt(hold2 ^ 2 + radius2 ^ 2 - 2 * hold2 * radius2 * Cos(d * Pi() / 180))
+        A = Sqrt(radius5 ^ 2 + radius2 ^ 2 - 2 * radius5 * radius2 * Cos(d * Pi() / 180))
         ' (u3, v3) is the flank end toward the inner diameter, reached by stepping from (u2, v2)
         ' the opposite way along the same flank direction.
         u3 = u2 - A * Sin(Pi() / (360 / beta)) / 10
@@ -294,40 +294,40 @@ Partial Module INV
         End If
 
 
-        Kreise = oSketch3.SketchPoints()
+        Punkte3 = oSketch3.SketchPoints()
 
 
-        sPoint1(0) = Kreise.Add(tg.CreatePoint2d(u3, v3), False)
-        sPoint1(1) = Kreise.Add(tg.CreatePoint2d(u1, v1), False)
+        sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(u3, v3), False)
+        sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(u1, v1), False)
         line1 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(1), sPoint1(0))
-        sPoint1(0) = Kreise.Add(tg.CreatePoint2d(0, 0), False)
+        sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(0, 0), False)
         ' Grounding the origin keeps the symmetry and equal-length constraints from moving the
         ' whole sketch.
         oSketch3.GeometricConstraints.AddGround(CType(sPoint1(0), SketchEntity))
         ' This point on the outer circle lies 180 / z degrees off the Y axis, for example 30
         ' degrees for z = 6. zentrumlinie from the origin to it is the symmetry line of one tooth
         ' or gap.
-        sPoint1(1) = Kreise.Add(tg.CreatePoint2d((profil.d1 / 20 * Sin(2 * (360 - b2) * Pi() / 180)), profil.d1 / 20 * Cos(2 * (360 - b2) * Pi() / 180)), False)
+        sPoint1(1) = Punkte3.Add(tg.CreatePoint2d((profil.d1 / 20 * Sin(2 * (360 - b2) * Pi() / 180)), profil.d1 / 20 * Cos(2 * (360 - b2) * Pi() / 180)), False)
         zentrumlinie = oSketch3.SketchLines.AddByTwoPoints(sPoint1(1), sPoint1(0))
         zentrumlinie.Construction = True
 
         r1 = (profil.d1 / 20 * Sin(2 * (360 - b2) * Pi() / 180))
         M1 = (profil.d1 / 20) - profil.d1 / 20 * Cos(2 * (360 - b2) * Pi() / 180)
-        ' history is the chord from (0, R) to that point, which is 2R·sin(90 / z degrees). Asin
-        ' needs history / R ≤ 1, which holds only for z ≥ 3; for z = 6, theta = 90 − 31.17 = 58.83
+        ' sehne is the chord from (0, R) to that point, which is 2R·sin(90 / z degrees). Asin
+        ' needs sehne / R ≤ 1, which holds only for z ≥ 3; for z = 6, theta = 90 − 31.17 = 58.83
         ' degrees.
-        history = Sqrt(r1 * r1 + M1 * M1)
-        theta = Asin(history / ((profil.d1 / 20)))
+        sehne = Sqrt(r1 * r1 + M1 * M1)
+        theta = Asin(sehne / ((profil.d1 / 20)))
         theta = Math.PI / 2 - theta
 
 
         ze = spiegelPunkt(u3, v3, theta)
-        sPoint1(0) = Kreise.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
+        sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
         ze = spiegelPunkt(u1, v1, theta)
-        sPoint1(1) = Kreise.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
+        sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
         line2 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
 
-        Mittelpunkt = Kreise.Add(tg.CreatePoint2d(0, 0), False)
+        Mittelpunkt = Punkte3.Add(tg.CreatePoint2d(0, 0), False)
         ' The symmetry and equal-length constraints bind line2 to line1 across zentrumlinie,
         ' whatever coordinates line2 was created from.
         oSketch3.GeometricConstraints.AddSymmetry(CType(line1, SketchEntity), CType(line2, SketchEntity), zentrumlinie)
@@ -353,21 +353,21 @@ Partial Module INV
             arc4 = oSketch3.SketchArcs.AddByCenterStartEndPoint(tg.CreatePoint2d(ze(0), ze(1)), tg.CreatePoint2d(ze2(0), ze2(1)), tg.CreatePoint2d(ze1(0), ze1(1)), True)
             oSketch3.GeometricConstraints.AddSymmetry(CType(arc3, SketchEntity), CType(arc4, SketchEntity), zentrumlinie)
 
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d(0, v5), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(0, v5), False)
             ' The profile drops 0.05 cm below v5, inside the core cylinder, so the joined tooth
             ' overlaps the core rather than only touching it.
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d(0, v5 - 0.05), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(0, v5 - 0.05), False)
             line3 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
 
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d(0, v5 - 0.05), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(0, v5 - 0.05), False)
             ' 4 * (360 - b2) equals 360 / z, one full pitch; for z = 6 that is 60 degrees. line3
             ' at 0 degrees and line7 at one pitch are mirror images across the 180 / z symmetry
             ' line.
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d((v5 - 0.05) * Sin(4 * (360 - b2) * Pi() / 180), (v5 - 0.05) * Cos(4 * (360 - b2) * Pi() / 180)), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d((v5 - 0.05) * Sin(4 * (360 - b2) * Pi() / 180), (v5 - 0.05) * Cos(4 * (360 - b2) * Pi() / 180)), False)
             line5 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
 
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d((v5 - 0.05) * Sin(4 * (360 - b2) * Pi() / 180), (v5 - 0.05) * Cos(4 * (360 - b2) * Pi() / 180)), False)
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d(v5 * Sin(4 * (360 - b2) * Pi() / 180), v5 * Cos(4 * (360 - b2) * Pi() / 180)), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d((v5 - 0.05) * Sin(4 * (360 - b2) * Pi() / 180), (v5 - 0.05) * Cos(4 * (360 - b2) * Pi() / 180)), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(v5 * Sin(4 * (360 - b2) * Pi() / 180), v5 * Cos(4 * (360 - b2) * Pi() / 180)), False)
             line7 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
 
             ' These merges close the loop arc1, line1, arc3, line3, line5, line7, arc4, line2,
@@ -392,28 +392,28 @@ Partial Module INV
         Else
 
             beta1 = Atan((u3 / v3)) * 180 / Pi()
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d(u3, v3), False)
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180)), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(u3, v3), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180)), False)
             line3 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
             ze = spiegelPunkt(u3, v3, theta)
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
             ze = spiegelPunkt(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180), theta)
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
 
             line4 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
             oSketch3.GeometricConstraints.AddSymmetry(CType(line3, SketchEntity), CType(line4, SketchEntity), zentrumlinie)
             oSketch3.GeometricConstraints.AddEqualLength(line3, line4)
 
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180)), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180)), False)
             ' x = y · tan(180 / z) puts this point on the symmetry line, so its mirrored
             ' counterpart lands on the same spot and line5 and line6 can be merged end to end.
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d(((v3 - 0.2 * v3 * Cos(beta1 * Pi() / 180)) * Tan(2 * (360 - b2) * Pi() / 180)), v3 - 0.2 * v3 * Cos(beta1 * Pi() / 180)), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(((v3 - 0.2 * v3 * Cos(beta1 * Pi() / 180)) * Tan(2 * (360 - b2) * Pi() / 180)), v3 - 0.2 * v3 * Cos(beta1 * Pi() / 180)), False)
             line5 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
             ze = spiegelPunkt(u3 - (u3 * Sin(beta1 * Pi() / 180)), v3 - 0.1 * v3 * Cos(beta1 * Pi() / 180), theta)
-            sPoint1(0) = Kreise.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
+            sPoint1(0) = Punkte3.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
             ze = spiegelPunkt(((v3 - 0.2 * v3 * Cos(beta1 * Pi() / 180)) * Tan(2 * (360 - b2) * Pi() / 180)), v3 - 0.2 * v3 * Cos(beta1 * Pi() / 180), theta)
 
-            sPoint1(1) = Kreise.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
+            sPoint1(1) = Punkte3.Add(tg.CreatePoint2d(ze(0), ze(1)), False)
             line6 = oSketch3.SketchLines.AddByTwoPoints(sPoint1(0), sPoint1(1))
 
 
@@ -564,9 +564,9 @@ Partial Module INV
             Punkte = Nothing
         End If
 
-        If Kreise Is Nothing = False Then
-            Runtime.InteropServices.Marshal.ReleaseComObject(Kreise)
-            Kreise = Nothing
+        If Punkte3 Is Nothing = False Then
+            Runtime.InteropServices.Marshal.ReleaseComObject(Punkte3)
+            Punkte3 = Nothing
         End If
 
         If Mittelpunkt Is Nothing = False Then
@@ -766,9 +766,9 @@ Fehler:
             Punkte = Nothing
         End If
 
-        If Kreise Is Nothing = False Then
-            Runtime.InteropServices.Marshal.ReleaseComObject(Kreise)
-            Kreise = Nothing
+        If Punkte3 Is Nothing = False Then
+            Runtime.InteropServices.Marshal.ReleaseComObject(Punkte3)
+            Punkte3 = Nothing
         End If
 
         If Mittelpunkt Is Nothing = False Then

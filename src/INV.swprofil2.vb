@@ -35,11 +35,11 @@ Partial Module INV
         Dim kreise2 As Inventor.SketchCircles = Nothing
         Dim kreise3 As Inventor.SketchCircles = Nothing
         Dim kreise5 As Inventor.SketchCircles = Nothing
-        Dim loch As Inventor.ExtrudeFeature = Nothing
+        Dim flansch As Inventor.ExtrudeFeature = Nothing
         Dim rundbogen1 As Inventor.SketchArc = Nothing
         Dim Arbeitsebene As Inventor.WorkPlane = Nothing
-        Dim winkeltext1 As String
-        Dim winkel As String
+        Dim fragetext As String
+        Dim eingabe As String
         Dim radius As String
 
 
@@ -54,7 +54,7 @@ Partial Module INV
         Dim rotationsprofil1 As Inventor.Profile = Nothing
         Dim rotationsprofil2 As Inventor.Profile = Nothing
         Dim kreise6 As Inventor.SketchCircles = Nothing
-        Dim line As Inventor.WorkAxis = Nothing
+        Dim achse As Inventor.WorkAxis = Nothing
 
         partDoc = Nothing
         TG = Nothing
@@ -66,7 +66,7 @@ Partial Module INV
         kreise1 = Nothing
         kreise5 = Nothing
         kreise3 = Nothing
-        loch = Nothing
+        flansch = Nothing
         Sketch9 = Nothing
         sketch13 = Nothing
         lagerprofil1 = Nothing
@@ -79,7 +79,7 @@ Partial Module INV
         geradelinie5 = Nothing
         Arbeitsebene = Nothing
         rundbogen1 = Nothing
-        line = Nothing
+        achse = Nothing
 
         ' Every COM error jumps to the release block, which shows it. The part built so far
         ' stays in Inventor.
@@ -96,9 +96,9 @@ Partial Module INV
             partDoc = InvApp.ActiveDocument
             partCompDef = partDoc.ComponentDefinition
             If Not partCompDef Is Nothing Then
-                ' Features.Count = Nothing is Count = 0, so an empty active part is reused and one
-                ' that already has features gets a fresh document.
-                If (Not partCompDef.Features.Count = Nothing) Then
+                ' An empty active part is reused, and one that already has features gets a fresh
+                ' document.
+                If partCompDef.Features.Count <> 0 Then
                     partDoc = InvApp.Documents.Add(DocumentTypeEnum.kPartDocumentObject, InvApp.GetTemplateFile(DocumentTypeEnum.kPartDocumentObject, SystemOfMeasureEnum.kDefaultSystemOfMeasure, DraftingStandardEnum.kDefault_DraftingStandard), True)
                 End If
             Else
@@ -133,20 +133,20 @@ Partial Module INV
 
         kreise1 = Sketch1.SketchCircles
         If nabenindex = 0 Then
-            winkeltext1 = lang.getText("msg_outerdiameter") & profil.d1 & lang.getText("msg_getdiameter")
+            fragetext = lang.getText("msg_outerdiameter") & profil.d1 & lang.getText("msg_getdiameter")
             ' The suggested value is d1 - d2 rounded to whole units, e.g. d1 = 100, d2 = 40
             ' suggests 60.
-            winkel = InputBox(winkeltext1, lang.getText("msg_question"), CStr(System.Math.Round(profil.d1 - profil.d2, 0)))
-            If winkel = "" Then GoTo Aufraeumen
-            radius = Val(testdezimal(winkel))
+            eingabe = InputBox(fragetext, lang.getText("msg_question"), CStr(System.Math.Round(profil.d1 - profil.d2, 0)))
+            If eingabe = "" Then GoTo Aufraeumen
+            radius = Val(testdezimal(eingabe))
             ' Asks again until the value is positive. Text that Val cannot read becomes 0 and also
             ' asks again. An empty answer or Cancel releases and leaves the method.
             While radius <= 0
                 MsgBox(lang.getText("msg_radius_is"))
-                winkeltext1 = lang.getText("msg_outerdiameter") & profil.d1 & lang.getText("msg_getdiameter")
-                winkel = InputBox(winkeltext1, lang.getText("msg_question"), CStr(System.Math.Round(profil.d1 - profil.d2, 0)))
-                If winkel = "" Then GoTo Aufraeumen
-                radius = Val(testdezimal(winkel))
+                fragetext = lang.getText("msg_outerdiameter") & profil.d1 & lang.getText("msg_getdiameter")
+                eingabe = InputBox(fragetext, lang.getText("msg_question"), CStr(System.Math.Round(profil.d1 - profil.d2, 0)))
+                If eingabe = "" Then GoTo Aufraeumen
+                radius = Val(testdezimal(eingabe))
             End While
             ' Entered value / 10 in API units, e.g. 8 gives a flange radius of 0.8.
             Flanschradius = radius / 10
@@ -175,7 +175,7 @@ Partial Module INV
             lagerprofil5 = Sketch9.Profiles.AddForSolid(True, Reflection.Missing.Value, Reflection.Missing.Value)
             ' The flange grows upward from the XY plane to z = 1.5 * Flanschradius. The tooth
             ' sketch plane below is offset by the same amount, so the two must stay equal.
-            loch = partCompDef.Features.ExtrudeFeatures.AddByDistanceExtent(lagerprofil5, 1.5 * Flanschradius, PartFeatureExtentDirectionEnum.kPositiveExtentDirection, PartFeatureOperationEnum.kJoinOperation, Reflection.Missing.Value)
+            flansch = partCompDef.Features.ExtrudeFeatures.AddByDistanceExtent(lagerprofil5, 1.5 * Flanschradius, PartFeatureExtentDirectionEnum.kPositiveExtentDirection, PartFeatureOperationEnum.kJoinOperation, Reflection.Missing.Value)
             ' rundansicht
             If InvApp.SoftwareVersion.Major > 11 Then
                 If InvApp.ActiveEditObject Is Nothing Then
@@ -312,10 +312,10 @@ Partial Module INV
             ' slots.
             loch1 = partCompDef.Features.ExtrudeFeatures.AddByDistanceExtent(lagerprofil1, profil.ltr / 10 + Flanschradius * 1.5, PartFeatureExtentDirectionEnum.kNegativeExtentDirection, PartFeatureOperationEnum.kJoinOperation, Reflection.Missing.Value)
             ObjectCollection.Add(loch1)
-            line = partCompDef.WorkAxes.Item(3) 'positiv Z
+            achse = partCompDef.WorkAxes.Item(3) 'positiv Z
             ' profil.z copies fitted into a full turn give equal spacing, e.g. z = 12 puts them
             ' 30° apart.
-            partCompDef.Features.CircularPatternFeatures.Add(ObjectCollection, line, True, profil.z, 2 * Pi(), True, PatternComputeTypeEnum.kIdenticalCompute)
+            partCompDef.Features.CircularPatternFeatures.Add(ObjectCollection, achse, True, profil.z, 2 * Pi(), True, PatternComputeTypeEnum.kIdenticalCompute)
             '  durchleuchtung-------------------------------------------------------------------------------------
             Dim aussenradius As Double
             Dim innenradius As Double
@@ -374,7 +374,7 @@ Partial Module INV
             geradelinie8.EndSketchPoint.Merge(geradelinie6.StartSketchPoint)
 
             rotationsprofil2 = sketch8.Profiles.AddForSolid(True, Reflection.Missing.Value, Reflection.Missing.Value)
-            partCompDef.Features.RevolveFeatures.AddByAngle(rotationsprofil2, line, 2 * Pi(), PartFeatureExtentDirectionEnum.kPositiveExtentDirection, PartFeatureOperationEnum.kCutOperation)
+            partCompDef.Features.RevolveFeatures.AddByAngle(rotationsprofil2, achse, 2 * Pi(), PartFeatureExtentDirectionEnum.kPositiveExtentDirection, PartFeatureOperationEnum.kCutOperation)
             ' Durchleuchtung ende-----------------------------------------------------------------------------------------
 
         Else
@@ -382,8 +382,8 @@ Partial Module INV
             lagerprofil1 = sketch13.Profiles.AddForSolid(True, Reflection.Missing.Value, Reflection.Missing.Value)
             loch1 = partCompDef.Features.ExtrudeFeatures.AddByDistanceExtent(lagerprofil1, profil.ltr / 10, PartFeatureExtentDirectionEnum.kNegativeExtentDirection, PartFeatureOperationEnum.kCutOperation, Reflection.Missing.Value)
             ObjectCollection.Add(loch1)
-            line = partCompDef.WorkAxes.Item(3) 'positiv Z
-            partCompDef.Features.CircularPatternFeatures.Add(ObjectCollection, line, True, profil.z, 2 * Pi(), True, PatternComputeTypeEnum.kIdenticalCompute)
+            achse = partCompDef.WorkAxes.Item(3) 'positiv Z
+            partCompDef.Features.CircularPatternFeatures.Add(ObjectCollection, achse, True, profil.z, 2 * Pi(), True, PatternComputeTypeEnum.kIdenticalCompute)
 
             If InvApp.SoftwareVersion.Major > 11 Then
                 If InvApp.ActiveEditObject Is Nothing Then
@@ -509,9 +509,9 @@ Aufraeumen:
             System.Runtime.InteropServices.Marshal.ReleaseComObject(rotationsprofil2)
             rotationsprofil2 = Nothing
         End If
-        If loch IsNot Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(loch)
-            loch = Nothing
+        If flansch IsNot Nothing Then
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(flansch)
+            flansch = Nothing
         End If
         If loch1 IsNot Nothing Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(loch1)
@@ -557,7 +557,7 @@ Aufraeumen:
             System.Runtime.InteropServices.Marshal.ReleaseComObject(rundbogen1)
             rundbogen1 = Nothing
         End If
-        If line IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(line) : line = Nothing
+        If achse IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(achse) : achse = Nothing
         If sketch8 IsNot Nothing Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(sketch8)
             sketch8 = Nothing
