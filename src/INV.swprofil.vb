@@ -157,7 +157,7 @@ Partial Module INV
         sw = 30 * u3
 
         ' The message-and-exit path runs after profil.d1 and profil.d2 have already been changed.
-        If InvApp Is Nothing = False Then
+        If InvApp IsNot Nothing Then
             InvApp.Visible = True
         Else
             MsgBox(lang.getText("msg_swnotfound"), MsgBoxStyle.OkOnly, msgboxHeadline)
@@ -172,7 +172,7 @@ Partial Module INV
             swDocument = InvApp.ActiveDocument
             swPart = swDocument.ComponentDefinition
 
-            If swPart Is Nothing = False Then
+            If swPart IsNot Nothing Then
                 If swPart.Features.Count = 0 Then
 
                 Else
@@ -468,194 +468,194 @@ Partial Module INV
         InvApp.ActiveView.Fit()
         InvApp.ActiveView.Update()
 
-        If swDocument Is Nothing = False Then
+        If swDocument IsNot Nothing Then
             ' Each COM reference is released once and set to Nothing. Any new Inventor object
             ' variable must be added both here and in the matching list after Fehler.
             Runtime.InteropServices.Marshal.ReleaseComObject(swDocument)
             swDocument = Nothing
         End If
-        If swPart Is Nothing = False Then
+        If swPart IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swPart)
             swPart = Nothing
         End If
 
-        If tg Is Nothing = False Then
+        If tg IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(tg)
             tg = Nothing
         End If
 
-        If swCollection Is Nothing = False Then
+        If swCollection IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swCollection)
             swCollection = Nothing
         End If
 
-        If oSketch1 Is Nothing = False Then
+        If oSketch1 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oSketch1)
             oSketch1 = Nothing
         End If
-        If oCircles Is Nothing = False Then
+        If oCircles IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oCircles)
             oCircles = Nothing
         End If
-        If oCircleSitz Is Nothing = False Then
+        If oCircleSitz IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oCircleSitz)
             oCircleSitz = Nothing
         End If
-        If Circles Is Nothing = False Then
+        If Circles IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Circles)
             Circles = Nothing
         End If
 
-        If oProfil Is Nothing = False Then
+        If oProfil IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oProfil)
             oProfil = Nothing
         End If
 
-        If Sitz Is Nothing = False Then
+        If Sitz IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Sitz)
             Sitz = Nothing
         End If
 
-        If dreh Is Nothing = False Then
+        If dreh IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(dreh)
             dreh = Nothing
         End If
 
-        If Profil1 Is Nothing = False Then
+        If Profil1 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Profil1)
             Profil1 = Nothing
         End If
 
-        If swExtrudeDef4 Is Nothing = False Then
+        If swExtrudeDef4 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swExtrudeDef4)
             swExtrudeDef4 = Nothing
         End If
 
-        If swExtrudeDef3 Is Nothing = False Then
+        If swExtrudeDef3 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swExtrudeDef3)
             swExtrudeDef3 = Nothing
         End If
 
-        If swExtrudeDef1 Is Nothing = False Then
+        If swExtrudeDef1 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swExtrudeDef1)
             swExtrudeDef1 = Nothing
         End If
 
-        If swExtrudeDef2 Is Nothing = False Then
+        If swExtrudeDef2 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swExtrudeDef2)
             swExtrudeDef2 = Nothing
         End If
 
-        If oSketch2 Is Nothing = False Then
+        If oSketch2 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oSketch2)
             oSketch2 = Nothing
         End If
-        If oSketch4 Is Nothing = False Then
+        If oSketch4 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oSketch4)
             oSketch4 = Nothing
         End If
-        If oSketch3 Is Nothing = False Then
+        If oSketch3 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oSketch3)
             oSketch3 = Nothing
         End If
 
-        If Punkte Is Nothing = False Then
+        If Punkte IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Punkte)
             Punkte = Nothing
         End If
 
-        If Punkte3 Is Nothing = False Then
+        If Punkte3 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Punkte3)
             Punkte3 = Nothing
         End If
 
-        If Mittelpunkt Is Nothing = False Then
+        If Mittelpunkt IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Mittelpunkt)
             Mittelpunkt = Nothing
         End If
 
-        If linehole Is Nothing = False Then
+        If linehole IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(linehole)
             linehole = Nothing
         End If
-        If line1 Is Nothing = False Then
+        If line1 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line1)
             line1 = Nothing
         End If
-        If line3 Is Nothing = False Then
+        If line3 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line3)
             line3 = Nothing
         End If
-        If line5 Is Nothing = False Then
+        If line5 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line5)
             line5 = Nothing
         End If
-        If line7 Is Nothing = False Then
+        If line7 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line7)
             line7 = Nothing
         End If
-        If zentrumlinie Is Nothing = False Then
+        If zentrumlinie IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(zentrumlinie)
             zentrumlinie = Nothing
         End If
-        If line2 Is Nothing = False Then
+        If line2 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line2)
             line2 = Nothing
         End If
-        If line4 Is Nothing = False Then
+        If line4 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line4)
             line4 = Nothing
         End If
-        If line6 Is Nothing = False Then
+        If line6 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line6)
             line6 = Nothing
         End If
-        If WPln Is Nothing = False Then
+        If WPln IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(WPln)
             WPln = Nothing
         End If
-        If arc1 Is Nothing = False Then
+        If arc1 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(arc1)
             arc1 = Nothing
         End If
-        If arc3 Is Nothing = False Then
+        If arc3 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(arc3)
             arc3 = Nothing
         End If
-        If arc2 Is Nothing = False Then
+        If arc2 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(arc2)
             arc2 = Nothing
         End If
-        If arc4 Is Nothing = False Then
+        If arc4 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(arc4)
             arc4 = Nothing
         End If
-        If wAxis Is Nothing = False Then
+        If wAxis IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(wAxis)
             wAxis = Nothing
         End If
-        If objView Is Nothing = False Then
+        If objView IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(objView)
             objView = Nothing
         End If
-        If objCam Is Nothing = False Then
+        If objCam IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(objCam)
             objCam = Nothing
         End If
 
 
-        If objPoint Is Nothing = False Then
+        If objPoint IsNot Nothing Then
             For ijk As Integer = 0 To objPoint.Length - 1
-                If objPoint(ijk) Is Nothing = False Then
+                If objPoint(ijk) IsNot Nothing Then
                     Runtime.InteropServices.Marshal.ReleaseComObject(objPoint(ijk))
                     objPoint(ijk) = Nothing
                 End If
             Next
             objPoint = Nothing
         End If
-        If sPoint1 Is Nothing = False Then
+        If sPoint1 IsNot Nothing Then
             For ijk As Integer = 0 To sPoint1.Length - 1
-                If sPoint1(ijk) Is Nothing = False Then
+                If sPoint1(ijk) IsNot Nothing Then
                     Runtime.InteropServices.Marshal.ReleaseComObject(sPoint1(ijk))
                     sPoint1(ijk) = Nothing
                 End If
@@ -672,192 +672,192 @@ Fehler:
 
         ' This repeats the release list above for the error path. Objects still Nothing at the
         ' point of failure are skipped.
-        If swDocument Is Nothing = False Then
+        If swDocument IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swDocument)
             swDocument = Nothing
         End If
-        If swPart Is Nothing = False Then
+        If swPart IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swPart)
             swPart = Nothing
         End If
 
-        If tg Is Nothing = False Then
+        If tg IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(tg)
             tg = Nothing
         End If
 
-        If swCollection Is Nothing = False Then
+        If swCollection IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swCollection)
             swCollection = Nothing
         End If
 
-        If oSketch1 Is Nothing = False Then
+        If oSketch1 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oSketch1)
             oSketch1 = Nothing
         End If
-        If oCircles Is Nothing = False Then
+        If oCircles IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oCircles)
             oCircles = Nothing
         End If
-        If oCircleSitz Is Nothing = False Then
+        If oCircleSitz IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oCircleSitz)
             oCircleSitz = Nothing
         End If
-        If Circles Is Nothing = False Then
+        If Circles IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Circles)
             Circles = Nothing
         End If
 
-        If oProfil Is Nothing = False Then
+        If oProfil IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oProfil)
             oProfil = Nothing
         End If
 
-        If Sitz Is Nothing = False Then
+        If Sitz IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Sitz)
             Sitz = Nothing
         End If
 
-        If dreh Is Nothing = False Then
+        If dreh IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(dreh)
             dreh = Nothing
         End If
 
-        If Profil1 Is Nothing = False Then
+        If Profil1 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Profil1)
             Profil1 = Nothing
         End If
 
-        If swExtrudeDef4 Is Nothing = False Then
+        If swExtrudeDef4 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swExtrudeDef4)
             swExtrudeDef4 = Nothing
         End If
 
-        If swExtrudeDef3 Is Nothing = False Then
+        If swExtrudeDef3 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swExtrudeDef3)
             swExtrudeDef3 = Nothing
         End If
 
-        If swExtrudeDef1 Is Nothing = False Then
+        If swExtrudeDef1 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swExtrudeDef1)
             swExtrudeDef1 = Nothing
         End If
 
-        If swExtrudeDef2 Is Nothing = False Then
+        If swExtrudeDef2 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(swExtrudeDef2)
             swExtrudeDef2 = Nothing
         End If
 
-        If oSketch2 Is Nothing = False Then
+        If oSketch2 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oSketch2)
             oSketch2 = Nothing
         End If
-        If oSketch4 Is Nothing = False Then
+        If oSketch4 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oSketch4)
             oSketch4 = Nothing
         End If
-        If oSketch3 Is Nothing = False Then
+        If oSketch3 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(oSketch3)
             oSketch3 = Nothing
         End If
 
-        If Punkte Is Nothing = False Then
+        If Punkte IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Punkte)
             Punkte = Nothing
         End If
 
-        If Punkte3 Is Nothing = False Then
+        If Punkte3 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Punkte3)
             Punkte3 = Nothing
         End If
 
-        If Mittelpunkt Is Nothing = False Then
+        If Mittelpunkt IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Mittelpunkt)
             Mittelpunkt = Nothing
         End If
 
-        If linehole Is Nothing = False Then
+        If linehole IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(linehole)
             linehole = Nothing
         End If
-        If line1 Is Nothing = False Then
+        If line1 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line1)
             line1 = Nothing
         End If
-        If line3 Is Nothing = False Then
+        If line3 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line3)
             line3 = Nothing
         End If
-        If line5 Is Nothing = False Then
+        If line5 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line5)
             line5 = Nothing
         End If
-        If line7 Is Nothing = False Then
+        If line7 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line7)
             line7 = Nothing
         End If
-        If zentrumlinie Is Nothing = False Then
+        If zentrumlinie IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(zentrumlinie)
             zentrumlinie = Nothing
         End If
-        If line2 Is Nothing = False Then
+        If line2 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line2)
             line2 = Nothing
         End If
-        If line4 Is Nothing = False Then
+        If line4 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line4)
             line4 = Nothing
         End If
-        If line6 Is Nothing = False Then
+        If line6 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(line6)
             line6 = Nothing
         End If
-        If WPln Is Nothing = False Then
+        If WPln IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(WPln)
             WPln = Nothing
         End If
-        If arc1 Is Nothing = False Then
+        If arc1 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(arc1)
             arc1 = Nothing
         End If
-        If arc3 Is Nothing = False Then
+        If arc3 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(arc3)
             arc3 = Nothing
         End If
-        If arc2 Is Nothing = False Then
+        If arc2 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(arc2)
             arc2 = Nothing
         End If
-        If arc4 Is Nothing = False Then
+        If arc4 IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(arc4)
             arc4 = Nothing
         End If
-        If wAxis Is Nothing = False Then
+        If wAxis IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(wAxis)
             wAxis = Nothing
         End If
-        If objView Is Nothing = False Then
+        If objView IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(objView)
             objView = Nothing
         End If
-        If objCam Is Nothing = False Then
+        If objCam IsNot Nothing Then
             Runtime.InteropServices.Marshal.ReleaseComObject(objCam)
             objCam = Nothing
         End If
 
 
-        If objPoint Is Nothing = False Then
+        If objPoint IsNot Nothing Then
             For ijk As Integer = 0 To objPoint.Length - 1
-                If objPoint(ijk) Is Nothing = False Then
+                If objPoint(ijk) IsNot Nothing Then
                     Runtime.InteropServices.Marshal.ReleaseComObject(objPoint(ijk))
                     objPoint(ijk) = Nothing
                 End If
             Next
             objPoint = Nothing
         End If
-        If sPoint1 Is Nothing = False Then
+        If sPoint1 IsNot Nothing Then
             For ijk As Integer = 0 To sPoint1.Length - 1
-                If sPoint1(ijk) Is Nothing = False Then
+                If sPoint1(ijk) IsNot Nothing Then
                     Runtime.InteropServices.Marshal.ReleaseComObject(sPoint1(ijk))
                     sPoint1(ijk) = Nothing
                 End If
