@@ -116,8 +116,8 @@ Partial Module INV
                                 shaftCalcType = n(0).Attributes.GetNamedItem("type").Value
                             End If
                             If shaftCalcType = "Shaft" Then
-                                ' Any answer other than Yes
-                                ' builds a new part instead of changing the selected one.
+                                ' Any answer other than Yes builds a new part instead of changing the
+                                ' selected one.
                                 answer = MsgBox(lang.getText("txt_bauteil_anpassen"), MsgBoxStyle.YesNo, msgboxHeadline)
                                 If answer = MsgBoxResult.Yes Then
                                     ' The new lengths and diameters come from the calculation just read.

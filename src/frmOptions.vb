@@ -44,8 +44,7 @@ Friend Class frmOptions
 	Private Sub tfAccuracy_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tfAccuracy.LostFocus
 		Dim notNumeric As Boolean
 		Dim helpAccuracy As String
-		' Text that is not numeric, or a value of zero or less,
-		' restores the stored accuracy.
+		' Text that is not numeric, or a value of zero or less, restores the stored accuracy.
 		notNumeric = Not IsNumeric(tfAccuracy.Text)
 		helpAccuracy = testdezimal(tfAccuracy.Text)
 		If notNumeric Or Val(helpAccuracy) <= 0 Then
