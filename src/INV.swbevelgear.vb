@@ -113,10 +113,10 @@ Partial Module INV
             ' This is the pointed variant, used when there is no rim (lR or dR zero) and no hub.
             ' pitchAngle is in degrees.
             If (bevelgear.lR = 0 Or bevelgear.dR = 0) And bevelgear.lB = 0 Then 'Kugelradausführung, Kegel spitz
-                Dim archar As Double = bevelgear.outerTipCone / 2 - bevelgear.tE / Math.Tan(bevelgear.pitchAngle / 180 * Math.PI)
+                Dim kegelRadius As Double = bevelgear.outerTipCone / 2 - bevelgear.tE / Math.Tan(bevelgear.pitchAngle / 180 * Math.PI)
                 'kopfkreiszylinder
                 SketchPts(0) = line_Kopfhoehe.EndSketchPoint
-                SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(archar / 10, bevelgear.tB / 10))
+                SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(kegelRadius / 10, bevelgear.tB / 10))
                 ' Each segment starts at a copy of the previous end point and is then merged with
                 ' it. Without the merge the outline stays open, and AddForSolid below finds no
                 ' closed profile. Every later segment follows this pattern.
@@ -133,9 +133,9 @@ Partial Module INV
                     SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
                     'fasengegenseite
                     If Not bevelgear.dB = bevelgear.dR Then
-                        Dim archar As Double = bevelgear.tB - bevelgear.tBB + bevelgear.lB
+                        Dim fasenHoehe As Double = bevelgear.tB - bevelgear.tBB + bevelgear.lB
                         SketchPts(0) = line_Kopfhoehe.EndSketchPoint
-                        SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.dR / 20, archar / 10))
+                        SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.dR / 20, fasenHoehe / 10))
                         line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
                         SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
                     End If
@@ -143,32 +143,32 @@ Partial Module INV
 
                 'naben
                 If bevelgear.lB > 0 Then
-                    Dim archar As Double
+                    Dim nabenHoehe As Double
                     ' The hub starts below the rim chamfer when there is a rim, otherwise at the
                     ' top face tB.
                     If bevelgear.lR > 0 And bevelgear.dR > 0 Then
-                        archar = bevelgear.tB - bevelgear.tBB + bevelgear.lB
+                        nabenHoehe = bevelgear.tB - bevelgear.tBB + bevelgear.lB
                     Else
-                        archar = bevelgear.tB
+                        nabenHoehe = bevelgear.tB
                     End If
 
                     SketchPts(0) = line_Kopfhoehe.EndSketchPoint
-                    SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.dB / 20, archar / 10))
+                    SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.dB / 20, nabenHoehe / 10))
                     line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
                     SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
 
-                    archar = bevelgear.tB - bevelgear.tBB
+                    nabenHoehe = bevelgear.tB - bevelgear.tBB
                     SketchPts(0) = line_Kopfhoehe.EndSketchPoint
-                    SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.dB / 20, archar / 10))
+                    SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.dB / 20, nabenHoehe / 10))
                     line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
                     SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
                 End If
             End If
 
             ' hier folgt die lb
-            Dim achar As Double = bevelgear.LA + bevelgear.LW
+            Dim aussenKopfHoehe As Double = bevelgear.LA + bevelgear.LW
             SketchPts(0) = line_Kopfhoehe.EndSketchPoint
-            SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.outerTipCone / 20, achar / 10))
+            SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.outerTipCone / 20, aussenKopfHoehe / 10))
             line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
             SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
 
@@ -176,10 +176,10 @@ Partial Module INV
             If bevelgear.kopfkürzung Then
                 ' This adds a corner point bk away from (d_aik/2, LW) in the direction of
                 ' delta_aik (degrees). The inner tip is reached through it instead of directly.
-                Dim achar_ As Double = (bevelgear.d_aik / 2) + Math.Sin(bevelgear.delta_aik / 180 * Math.PI) * bevelgear.bk
-                Dim achar__ As Double = bevelgear.LW + Math.Cos(bevelgear.delta_aik / 180 * Math.PI) * bevelgear.bk
+                Dim eckRadius As Double = (bevelgear.d_aik / 2) + Math.Sin(bevelgear.delta_aik / 180 * Math.PI) * bevelgear.bk
+                Dim eckHoehe As Double = bevelgear.LW + Math.Cos(bevelgear.delta_aik / 180 * Math.PI) * bevelgear.bk
                 SketchPts(0) = line_Kopfhoehe.EndSketchPoint
-                SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(achar_ / 10, achar__ / 10))
+                SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(eckRadius / 10, eckHoehe / 10))
                 line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
                 SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
                 SketchPts(0) = line_Kopfhoehe.EndSketchPoint
@@ -195,15 +195,15 @@ Partial Module INV
 
 
             ' innen nach unten
-            Dim archar_ As Double = zuzeichnendeGesamtzahnHoehe - bevelgear.LW
+            Dim innenMass As Double = zuzeichnendeGesamtzahnHoehe - bevelgear.LW
             ' When the inner tip already lies on the bottom plane, the sloped flank would have
             ' zero length, so only the closing line is drawn. Otherwise x = innerTipCone/2 -
             ' h*tan(90° - pitchAngle), which is h/tan(pitchAngle) inward from the inner tip
             ' radius.
-            If Not archar_ = 0 Then
-                archar_ = bevelgear.innerTipCone / 2 - archar_ * Math.Tan(Math.PI / 2 - bevelgear.pitchAngle / 180 * Math.PI)
+            If Not innenMass = 0 Then
+                innenMass = bevelgear.innerTipCone / 2 - innenMass * Math.Tan(Math.PI / 2 - bevelgear.pitchAngle / 180 * Math.PI)
                 SketchPts(0) = line_Kopfhoehe.EndSketchPoint
-                SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(archar_ / 10, zuzeichnendeGesamtzahnHoehe / 10))
+                SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(innenMass / 10, zuzeichnendeGesamtzahnHoehe / 10))
                 line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
                 SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
             End If
