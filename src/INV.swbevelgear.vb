@@ -15,7 +15,7 @@ Partial Module INV
         Dim oSketchLines As SketchLines = Nothing 'zugehörige Linien
         Dim oSketchPoints As SketchPoints = Nothing 'Punkte zu den Linien
         Dim SketchPts(1) As SketchPoint
-        Dim line_tB, line_Kopfhoehe As SketchLine
+        Dim line_tB, line_Kontur As SketchLine
         Dim zuzeichnendeGesamtzahnHoehe As Double
         Dim achse_tB As WorkAxis = Nothing 'Drehachse tB
         Dim revolveFeat As RevolveFeature 'Drehteil
@@ -105,39 +105,39 @@ Partial Module INV
             ' coordinates and /20 for radii taken from diameters (dR = 50 gives x = 2.5).
             SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(0, bevelgear.tB / 10))
 
-            line_Kopfhoehe = oSketchLines.AddByTwoPoints(SketchPts(0), SketchPts(1))
+            line_Kontur = oSketchLines.AddByTwoPoints(SketchPts(0), SketchPts(1))
             ' line_tB keeps the first segment, which lies on x = 0 and serves as the revolve axis
-            ' and the closing point of the outline. line_Kopfhoehe moves on with each new segment.
-            line_tB = line_Kopfhoehe
+            ' and the closing point of the outline. line_Kontur moves on with each new segment.
+            line_tB = line_Kontur
 
             ' This is the pointed variant, used when there is no rim (lR or dR zero) and no hub.
             ' pitchAngle is in degrees.
             If (bevelgear.lR = 0 Or bevelgear.dR = 0) And bevelgear.lB = 0 Then 'Kugelradausführung, Kegel spitz
                 Dim kegelRadius As Double = bevelgear.outerTipCone / 2 - bevelgear.tE / Math.Tan(bevelgear.pitchAngle / 180 * Math.PI)
                 'kopfkreiszylinder
-                SketchPts(0) = line_Kopfhoehe.EndSketchPoint
+                SketchPts(0) = line_Kontur.EndSketchPoint
                 SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(kegelRadius / 10, bevelgear.tB / 10))
                 ' Each segment starts at a copy of the previous end point and is then merged with
                 ' it. Without the merge the outline stays open, and AddForSolid below finds no
                 ' closed profile. Every later segment follows this pattern.
-                line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
-                SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
+                line_Kontur = oSketchLines.AddByTwoPoints(line_Kontur.Geometry.EndPoint, SketchPts(1))
+                SketchPts(0).Merge(line_Kontur.StartSketchPoint)
             Else
                 ' A rim is drawn only when both lR and dR are positive. With a hub but no rim, the
                 ' outline goes straight to the hub at height tB.
                 If bevelgear.lR > 0 And bevelgear.dR > 0 Then 'normale RitzelRadausführung
                     'kopfkreiszylinder
-                    SketchPts(0) = line_Kopfhoehe.EndSketchPoint
+                    SketchPts(0) = line_Kontur.EndSketchPoint
                     SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.dR / 20, bevelgear.tB / 10))
-                    line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
-                    SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
+                    line_Kontur = oSketchLines.AddByTwoPoints(line_Kontur.Geometry.EndPoint, SketchPts(1))
+                    SketchPts(0).Merge(line_Kontur.StartSketchPoint)
                     'fasengegenseite
                     If Not bevelgear.dB = bevelgear.dR Then
                         Dim fasenHoehe As Double = bevelgear.tB - bevelgear.tBB + bevelgear.lB
-                        SketchPts(0) = line_Kopfhoehe.EndSketchPoint
+                        SketchPts(0) = line_Kontur.EndSketchPoint
                         SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.dR / 20, fasenHoehe / 10))
-                        line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
-                        SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
+                        line_Kontur = oSketchLines.AddByTwoPoints(line_Kontur.Geometry.EndPoint, SketchPts(1))
+                        SketchPts(0).Merge(line_Kontur.StartSketchPoint)
                     End If
                 End If
 
@@ -152,25 +152,25 @@ Partial Module INV
                         nabenHoehe = bevelgear.tB
                     End If
 
-                    SketchPts(0) = line_Kopfhoehe.EndSketchPoint
+                    SketchPts(0) = line_Kontur.EndSketchPoint
                     SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.dB / 20, nabenHoehe / 10))
-                    line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
-                    SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
+                    line_Kontur = oSketchLines.AddByTwoPoints(line_Kontur.Geometry.EndPoint, SketchPts(1))
+                    SketchPts(0).Merge(line_Kontur.StartSketchPoint)
 
                     nabenHoehe = bevelgear.tB - bevelgear.tBB
-                    SketchPts(0) = line_Kopfhoehe.EndSketchPoint
+                    SketchPts(0) = line_Kontur.EndSketchPoint
                     SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.dB / 20, nabenHoehe / 10))
-                    line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
-                    SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
+                    line_Kontur = oSketchLines.AddByTwoPoints(line_Kontur.Geometry.EndPoint, SketchPts(1))
+                    SketchPts(0).Merge(line_Kontur.StartSketchPoint)
                 End If
             End If
 
             ' hier folgt die lb
             Dim aussenKopfHoehe As Double = bevelgear.LA + bevelgear.LW
-            SketchPts(0) = line_Kopfhoehe.EndSketchPoint
+            SketchPts(0) = line_Kontur.EndSketchPoint
             SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.outerTipCone / 20, aussenKopfHoehe / 10))
-            line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
-            SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
+            line_Kontur = oSketchLines.AddByTwoPoints(line_Kontur.Geometry.EndPoint, SketchPts(1))
+            SketchPts(0).Merge(line_Kontur.StartSketchPoint)
 
             'kopfkürzung
             If bevelgear.kopfkürzung Then
@@ -178,19 +178,19 @@ Partial Module INV
                 ' delta_aik (degrees). The inner tip is reached through it instead of directly.
                 Dim eckRadius As Double = (bevelgear.d_aik / 2) + Math.Sin(bevelgear.delta_aik / 180 * Math.PI) * bevelgear.bk
                 Dim eckHoehe As Double = bevelgear.LW + Math.Cos(bevelgear.delta_aik / 180 * Math.PI) * bevelgear.bk
-                SketchPts(0) = line_Kopfhoehe.EndSketchPoint
+                SketchPts(0) = line_Kontur.EndSketchPoint
                 SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(eckRadius / 10, eckHoehe / 10))
-                line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
-                SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
-                SketchPts(0) = line_Kopfhoehe.EndSketchPoint
+                line_Kontur = oSketchLines.AddByTwoPoints(line_Kontur.Geometry.EndPoint, SketchPts(1))
+                SketchPts(0).Merge(line_Kontur.StartSketchPoint)
+                SketchPts(0) = line_Kontur.EndSketchPoint
                 SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.d_aik / 20, bevelgear.LW / 10))
-                line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
-                SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
+                line_Kontur = oSketchLines.AddByTwoPoints(line_Kontur.Geometry.EndPoint, SketchPts(1))
+                SketchPts(0).Merge(line_Kontur.StartSketchPoint)
             Else
-                SketchPts(0) = line_Kopfhoehe.EndSketchPoint
+                SketchPts(0) = line_Kontur.EndSketchPoint
                 SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(bevelgear.innerTipCone / 20, bevelgear.LW / 10))
-                line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
-                SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
+                line_Kontur = oSketchLines.AddByTwoPoints(line_Kontur.Geometry.EndPoint, SketchPts(1))
+                SketchPts(0).Merge(line_Kontur.StartSketchPoint)
             End If
 
 
@@ -202,18 +202,18 @@ Partial Module INV
             ' radius.
             If Not innenMass = 0 Then
                 innenMass = bevelgear.innerTipCone / 2 - innenMass * Math.Tan(Math.PI / 2 - bevelgear.pitchAngle / 180 * Math.PI)
-                SketchPts(0) = line_Kopfhoehe.EndSketchPoint
+                SketchPts(0) = line_Kontur.EndSketchPoint
                 SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(innenMass / 10, zuzeichnendeGesamtzahnHoehe / 10))
-                line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
-                SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
+                line_Kontur = oSketchLines.AddByTwoPoints(line_Kontur.Geometry.EndPoint, SketchPts(1))
+                SketchPts(0).Merge(line_Kontur.StartSketchPoint)
             End If
-            SketchPts(0) = line_Kopfhoehe.EndSketchPoint
+            SketchPts(0) = line_Kontur.EndSketchPoint
             SketchPts(1) = oSketchPoints.Add(oTransGeom.CreatePoint2d(0, zuzeichnendeGesamtzahnHoehe / 10))
-            line_Kopfhoehe = oSketchLines.AddByTwoPoints(line_Kopfhoehe.Geometry.EndPoint, SketchPts(1))
-            SketchPts(0).Merge(line_Kopfhoehe.StartSketchPoint)
+            line_Kontur = oSketchLines.AddByTwoPoints(line_Kontur.Geometry.EndPoint, SketchPts(1))
+            SketchPts(0).Merge(line_Kontur.StartSketchPoint)
 
             ' schluss mit unterer linie überlappend mit oberer linie
-            line_Kopfhoehe.EndSketchPoint.Merge(line_tB.StartSketchPoint)
+            line_Kontur.EndSketchPoint.Merge(line_tB.StartSketchPoint)
             ' The last segment ends on the axis at the bottom height and is merged with the start
             ' of line_tB. This closes the outline that the solid profile needs.
             prof = oSketch.Profiles.AddForSolid(True)
@@ -352,9 +352,9 @@ Partial Module INV
             Marshal.ReleaseComObject(oSketchPoints)
             oSketchPoints = Nothing
         End If
-        If Not (line_Kopfhoehe Is Nothing) Then
-            Marshal.ReleaseComObject(line_Kopfhoehe)
-            line_Kopfhoehe = Nothing
+        If Not (line_Kontur Is Nothing) Then
+            Marshal.ReleaseComObject(line_Kontur)
+            line_Kontur = Nothing
         End If
         If Not (prof Is Nothing) Then
             Marshal.ReleaseComObject(prof)
